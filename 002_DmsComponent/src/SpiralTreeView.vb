@@ -373,9 +373,9 @@ Public Class SpiralTreeView
                 ItemRow = ItemTable.Select(strSelect)
                 ' 選択されているItemの場合
                 If ItemRow.Length = 0 Then
-                    ' Finds the row by its current label, taken as the second path element. That
-                    ' is the item's own name when it sits directly under a top-level group.
-                    strSelect = ItemPositionColumn & " = '" & itemID & "' AND " & ItemNameColumn & " = '" & Name(1) & "'"
+                    ' Finds the row by its current label, the last path element, which is the
+                    ' item's own name at any depth.
+                    strSelect = ItemPositionColumn & " = '" & itemID & "' AND " & ItemNameColumn & " = '" & Name(Name.Length - 1) & "'"
                     ItemRow = ItemTable.Select(strSelect)
                     RenameItemRow(ItemRow(0), NodeName)
                     Me.SelectedNode.Text = NodeName
@@ -568,7 +568,7 @@ Public Class SpiralTreeView
     Public Function MoveSpiralRow(ByVal SpiralRow As DataRow, ByVal PastID As Integer) As Boolean
         If Undo Is Nothing Then
             SpiralRow.Item(SpiralPositionColumn) = PastID
-            Return Nothing
+            Return True
         Else
             Dim ColumnName As String
             Dim i As Integer
@@ -597,7 +597,7 @@ Public Class SpiralTreeView
     Public Function MoveItemRow(ByVal ItemRow As DataRow, ByVal PastID As Integer) As Boolean
         If Undo Is Nothing Then
             ItemRow.Item(ItemPositionColumn) = PastID
-            Return Nothing
+            Return True
         Else
             Dim ColumnName As String
             Dim i As Integer

@@ -207,6 +207,7 @@ Public Class clsExcelEdit
             objBaseSheet.Range(rangeString).Copy()
             ' RowNo and ColNo are 1-based and give the top-left cell of the paste.
             objPasteSheet.Paste(objPasteSheet.Cells(RowNo, ColNo))
+            Return True
 
         Catch e As Exception
             Console.WriteLine(e.Message)
@@ -223,6 +224,7 @@ Public Class clsExcelEdit
             ' Same clipboard copy as the other overload, but the sheets are passed in directly
             ' instead of being looked up by name.
             pasteSheet.Paste(pasteSheet.Cells(RowNo, ColNo))
+            Return True
 
         Catch e As Exception
             Console.WriteLine(e.Message)

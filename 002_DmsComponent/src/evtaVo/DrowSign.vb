@@ -13,7 +13,7 @@ Namespace evtaVo
   ''' Shared defaults for the Standard overload without font and color; setting them changes every
   ''' later call.
   ''' </summary>
-  Private Shared _SignFont As Font = New Font("ＭＳ 明朝", cytaDex.Unit.Length(12, cytaDex.Unit.point, cytaDex.Unit.mm), FontStyle.Bold, GraphicsUnit.Point)
+  Private Shared _SignFont As Font = New Font("ＭＳ 明朝", orConvert.Unit.Length(12, orConvert.Unit.point, orConvert.Unit.mm), FontStyle.Bold, GraphicsUnit.Point)
   Private Shared _SignColor As Color = Color.Black
   
   Public Shared Property SignFont() As Font
