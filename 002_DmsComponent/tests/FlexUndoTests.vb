@@ -14,16 +14,21 @@ Public Class FlexUndoTests
         Return row
     End Function
 
+    Private Function UndoWithDanAdded() As FlexUndo
+        Dim undo As FlexUndo = NewUndo(dst)
+        undo.BeginEdit("add")
+        undo.AddRow("ItemID", NewItem(4, "Dan"))
+        undo.EndEdit()
+        Return undo
+    End Function
+
     Private Function Names() As String()
         Return tblItem.Select(Nothing, "ItemID").Select(Function(r) CStr(r("ItemName"))).ToArray()
     End Function
 
     <Fact>
     Public Sub EditsApplyAndUndoRedoStepThroughThem()
-        Dim undo As FlexUndo = NewUndo(dst)
-        undo.BeginEdit("add")
-        undo.AddRow("ItemID", NewItem(4, "Dan"))
-        undo.EndEdit()
+        Dim undo As FlexUndo = UndoWithDanAdded()
         undo.BeginEdit("modify")
         Dim renamed As DataRow = NewItem(1, "Amy")
         renamed("SpiralID") = 3
@@ -66,10 +71,7 @@ Public Class FlexUndoTests
 
     <Fact>
     Public Sub TheSavedLogIsReplayedByTheNextFlexUndoUntilMarkedSaved()
-        Dim undo As FlexUndo = NewUndo(dst)
-        undo.BeginEdit("add")
-        undo.AddRow("ItemID", NewItem(4, "Dan"))
-        undo.EndEdit()
+        Dim undo As FlexUndo = UndoWithDanAdded()
         Assert.True(File.Exists(LogPath))
         Assert.DoesNotContain("Dan", File.ReadAllText(LogPath))
 
@@ -86,10 +88,7 @@ Public Class FlexUndoTests
 
     <Fact>
     Public Sub MainSystemSavedClearsTheLogWithClearOnSave()
-        Dim undo As FlexUndo = NewUndo(dst)
-        undo.BeginEdit("add")
-        undo.AddRow("ItemID", NewItem(4, "Dan"))
-        undo.EndEdit()
+        Dim undo As FlexUndo = UndoWithDanAdded()
         undo.ClearOnSave = True
         undo.MainSystemSaved()
         Assert.Empty(undo.GetOperation())

@@ -1,8 +1,8 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Under the test host Application.StartupPath is the host's folder, so the tests put the data
-''' file there as the build puts it beside the program, and remove what they wrote.
+''' Under the test host Application.StartupPath is the host's folder, so the tests put the shipped
+''' data file there as the build puts it beside the program, and remove what they wrote.
 ''' </summary>
 Public Class ShakeCallTests
     Implements IDisposable
@@ -12,7 +12,7 @@ Public Class ShakeCallTests
     Private ReadOnly Dst As New dstShakeCall
 
     Public Sub New()
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ShakeCall.xml"), DataPath, True)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src", "ShakeCall.xml"), DataPath, True)
         Dst.ReadXml(DataPath)
         clsLanguageInfo.Dst = Dst
         clsLanguageInfo.Language = "English"
@@ -23,18 +23,25 @@ Public Class ShakeCallTests
         File.Delete(LogPath)
     End Sub
 
-    ''' <summary>Runs Main, and acts on the first window it opens.</summary>
+    ''' <summary>Runs Main, and acts on the window it opens; a failed check closes the window.</summary>
     Private Sub RunMain(ByVal args() As String, ByVal act As Action(Of Form))
+        Dim Failure As Exception = Nothing
         Dim tmr As New Timer With {.Interval = 50}
         AddHandler tmr.Tick, Sub()
-                                 Dim frm As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault()
-                                 If frm Is Nothing OrElse Not frm.Visible Then Exit Sub
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible)
+                                 If frm Is Nothing Then Exit Sub
                                  tmr.Stop()
-                                 act(frm)
+                                 Try
+                                     act(frm)
+                                 Catch ex As Exception
+                                     Failure = ex
+                                     frm.Close()
+                                 End Try
                              End Sub
         tmr.Start()
         basMain.Main(args)
         tmr.Dispose()
+        If Failure IsNot Nothing Then Throw Failure
     End Sub
 
     Private Function SavedRow() As DataRow
@@ -110,19 +117,15 @@ Public Class ShakeCallTests
     <Fact>
     Public Sub OkWritesEveryFieldIntoTheRowAndCancelWritesNone()
         Dim dRow As DataRow = Dst.Tables("CopySetting").Rows(0)
-        Using frm As frmCopySetting = ShowDialogOn(dRow)
-            frm.cmbCopyType.Text = "No Copy"
-            frm.cmbTargetControl.Text = "File Delete"
-            frm.txtTargetFolda.Text = "Archive"
-            frm.btnCancel.PerformClick()
-        End Using
-        Assert.Equal(2, dRow("copyType"))
-        Using frm As frmCopySetting = ShowDialogOn(dRow)
-            frm.cmbCopyType.Text = "No Copy"
-            frm.cmbTargetControl.Text = "File Delete"
-            frm.txtTargetFolda.Text = "Archive"
-            frm.btnOK.PerformClick()
-        End Using
+        For Each Ok As Boolean In New Boolean() {False, True}
+            Using frm As frmCopySetting = ShowDialogOn(dRow)
+                frm.cmbCopyType.Text = "No Copy"
+                frm.cmbTargetControl.Text = "File Delete"
+                frm.txtTargetFolda.Text = "Archive"
+                If Ok Then frm.btnOK.PerformClick() Else frm.btnCancel.PerformClick()
+            End Using
+            If Not Ok Then Assert.Equal(New Object() {2, 1, "Backup", 256}, dRow.ItemArray)
+        Next
         Assert.Equal(New Object() {4, 2, "Archive", 256}, dRow.ItemArray)
     End Sub
 
