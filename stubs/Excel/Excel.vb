@@ -6,8 +6,6 @@ Imports System.IO
 
 Public Enum XlSaveAsAccessMode
     xlNoChange = 1
-    xlShared = 2
-    xlExclusive = 3
 End Enum
 
 Public Class Application

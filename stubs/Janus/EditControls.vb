@@ -77,7 +77,6 @@ Namespace EditControls
     End Class
 
     Public Class UIComboBoxItem
-        Public Property Value As Object
         Public Property Text As String
 
         Public Overrides Function ToString() As String
@@ -105,7 +104,7 @@ Namespace EditControls
         End Property
 
         Public Function Add(ByVal Value As Object) As Integer
-            Return Owner.Items.Add(New UIComboBoxItem With {.Value = Value, .Text = Convert.ToString(Value)})
+            Return Owner.Items.Add(New UIComboBoxItem With {.Text = Convert.ToString(Value)})
         End Function
 
         Public Sub Clear()
