@@ -14,7 +14,7 @@ Public Class frmExample
     Public Sub New()
         Dim tblSpiral As DataTable = Dst.Tables.Add("Spiral")
         tblSpiral.Columns.Add("SpiralID", GetType(Integer))
-        tblSpiral.Columns.Add("SortID", GetType(Integer))
+        tblSpiral.Columns.Add("SortID", GetType(Integer)).AutoIncrement = True
         tblSpiral.Columns.Add("SpiralName", GetType(String))
         tblSpiral.Columns.Add("ParentID", GetType(Integer))
         tblSpiral.Rows.Add(1, 1, "Sales", 0)
@@ -23,7 +23,7 @@ Public Class frmExample
         tblSpiral.Rows.Add(4, 2, "Osaka", 1)
         Dim tblItem As DataTable = Dst.Tables.Add("Item")
         tblItem.Columns.Add("ItemID", GetType(Integer))
-        tblItem.Columns.Add("SortID", GetType(Integer))
+        tblItem.Columns.Add("SortID", GetType(Integer)).AutoIncrement = True
         tblItem.Columns.Add("ItemName", GetType(String))
         tblItem.Columns.Add("SpiralID", GetType(Integer))
         tblItem.Rows.Add(1, 1, "Sato", 3)

@@ -640,7 +640,7 @@ Public Class FlexUndo
     Public Sub MainSystemSaved()
         If ClearOnSave Then
             '使わない時はクリア
-            dstFlexUndo.Clear()
+            OperationClear()
         Else
             Dim rOperationRows() As DataRow = dstFlexUndo.Tables("Operation").Select("FlleSave = False", "OperationID")
 

@@ -93,5 +93,15 @@ Public Class FlexUndoTests
         undo.MainSystemSaved()
         Assert.Empty(undo.GetOperation())
         Assert.Empty(New FlexUndo(NewSpiralData()).GetOperation())
+
+        ' The counters start again too, so the next edit is recovered and undone.
+        undo.BeginEdit("add")
+        undo.AddRow("ItemID", NewItem(5, "Eve"))
+        undo.EndEdit()
+        Dim reopened As DataSet = NewSpiralData()
+        Call New FlexUndo(reopened).RecoveryLostData()
+        Assert.Single(reopened.Tables("Item").Select("ItemName = 'Eve'"))
+        undo.Undo(undo.GetUndoNo())
+        Assert.Equal(New String() {"Ann", "Bob", "Cid", "Dan"}, Names())
     End Sub
 End Class

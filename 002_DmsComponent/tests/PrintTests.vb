@@ -72,7 +72,9 @@ Public Class PrintTests
         g.Clear(Color.White)
         evtaVo.PrintString.Number(e, -123, 10, 10, 300, 40, font)
         Assert.InRange(Ink().Left, 10, 20)
-        Assert.Equal(positive.Right, Ink().Right)
+        ' Past the marker, only the digits are drawn: the marker replaces the minus.
+        g.FillRectangle(Brushes.White, 0, 0, 100, 200)
+        Assert.Equal(positive, Ink())
 
         g.Clear(Color.White)
         evtaVo.PrintString.StrNumber(e, "45", 10, 10, 300, 40, font)
@@ -113,17 +115,29 @@ Public Class PrintTests
         evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, 50.0F)
         Assert.InRange(Ink().Left, 60, 70)
         Assert.InRange(Ink().Right, 230, 262)
+        Dim isRed As Func(Of Boolean) = Function() Enumerable.Range(0, 400).Any(Function(x) Enumerable.Range(0, 200).Any(Function(y) bmp.GetPixel(x, y).R > 150 AndAlso bmp.GetPixel(x, y).G < 100))
         g.Clear(Color.White)
-        evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, 50.0F, Color.Black)
+        evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, 50.0F, Color.Red)
         Assert.InRange(Ink().Left, 60, 70)
+        Assert.True(isRed())
 
         g.Clear(Color.White)
         evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, True)
         Dim gaps As Rectangle = Ink()
-        g.Clear(Color.White)
-        evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, False, Color.Black)
-        Assert.True(Ink().Left < gaps.Left)
         Assert.True(gaps.Left > 60)
+        g.Clear(Color.White)
+        evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, False, Color.Red)
+        Assert.True(isRed())
+
+        ' Without gaps the characters run from the start of the box to its far edge.
+        g.Clear(Color.White)
+        evtaVo.PrintString.LayoutWithBlank(e, "ABC", 10, 10, 60, 40, font, True, False)
+        Assert.InRange(Ink().Left, 10, 20)
+        Assert.InRange(Ink().Right, 60, 71)
+        g.Clear(Color.White)
+        evtaVo.PrintString.LayoutWithBlank(e, "ABC", 10, 10, 40, 150, font, False, False)
+        Assert.InRange(Ink().Top, 10, 20)
+        Assert.InRange(Ink().Bottom, 140, 161)
     End Sub
 
     <Fact>

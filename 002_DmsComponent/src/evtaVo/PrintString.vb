@@ -20,8 +20,8 @@ Public Class PrintString
 
     ''' <summary>
     ''' Prints a Long right-aligned across the box. With ReplaceSign and a negative value it draws
-    ''' the number first, then the ▲ marker in a smaller font. The marker call must come after the
-    ''' number, because printFont is replaced for it.
+    ''' the number first without its minus, then the ▲ marker in a smaller font. The marker call
+    ''' must come after the number, because printFont is replaced for it.
     ''' </summary>
     Public Shared Sub Number(ByVal e As System.Drawing.Printing.PrintPageEventArgs, _
                             ByVal printNumber As Long, _
@@ -42,7 +42,7 @@ Public Class PrintString
             ' checks integer overflow. This overload divides the measured width by 10; the Color
             ' overload uses it unscaled.
             signWidth = g.MeasureString((-1 * printNumber), printFont).Width / 10
-            Call StandardBase(e, printNumber, X, Y, Width, Height, printFont, True, Color.Black, StringAlignment.Far, VerticalAlignment, False)
+            Call StandardBase(e, (-1 * printNumber), X, Y, Width, Height, printFont, True, Color.Black, StringAlignment.Far, VerticalAlignment, False)
 
             ' The marker font is 0.6 times the size and always in pixels, whatever unit the
             ' caller's font uses: a size-10 font gives a 6-pixel marker font. printFont is ByVal,
@@ -82,7 +82,7 @@ Public Class PrintString
         If ReplaceSign AndAlso printNumber < 0 Then
 
             signWidth = g.MeasureString((-1 * printNumber), printFont).Width
-            Call StandardBase(e, printNumber, X, Y, Width, Height, printFont, True, Color, StringAlignment.Far, VerticalAlignment, False)
+            Call StandardBase(e, (-1 * printNumber), X, Y, Width, Height, printFont, True, Color, StringAlignment.Far, VerticalAlignment, False)
 
             printFont = New System.Drawing.Font(printFont.Name, CType(printFont.Size * signSize, Single), printFont.Style, GraphicsUnit.Pixel)
             Call StandardBase(e, signString, X, Y, (Width - signWidth), Height, printFont, True, Color, StringAlignment.Near, VerticalAlignment, False)
@@ -469,7 +469,7 @@ Public Class PrintString
             End If
             For i = 1 To printString.Length
                 '----- printFontサイズを超える　-------------------------
-                Call basPrintFunction.FontWriteEx(e, sl, 1, ((X + BlankLength + (fs * (i - 1))) / 10), (Y / 10), Mid(printString, i, 1), printFont, True, (Width / 10), StringAlignment.Near, (Height / 10), Alignment)
+                Call basPrintFunction.FontWriteEx(e, sl, 1, ((X + BlankLength + (fs * (i - 1))) / 10), (Y / 10), Mid(printString, i, 1), printFont, True, Color, (Width / 10), StringAlignment.Near, (Height / 10), Alignment)
             Next
         Else
             fw = printFont.Height
@@ -485,7 +485,7 @@ Public Class PrintString
             '縦向きの場合は、行間を均等にする
             For i = 1 To printString.Length
                 '----- printFontサイズを超える（縦書き）　----------------
-                Call basPrintFunction.FontWriteEx(e, 1, sl, (X / 10), ((Y + BlankLength + (fs * (i - 1))) / 10), Mid$(printString, i, 1), printFont, True, aw / 10, Alignment, (Height / 10), StringAlignment.Near)
+                Call basPrintFunction.FontWriteEx(e, 1, sl, (X / 10), ((Y + BlankLength + (fs * (i - 1))) / 10), Mid$(printString, i, 1), printFont, True, Color, aw / 10, Alignment, (Height / 10), StringAlignment.Near)
             Next
         End If
 
@@ -583,12 +583,12 @@ Public Class PrintString
                 Else
                     bh = 0
                     hh = (Width - (fw * printString.Length)) / (printString.Length - 1)
-                    hh = hh - fw
+                    hh = hh + fw
                 End If
             End If
             For i = 1 To printString.Length
                 '----- printFontサイズを超える　-------------------------
-                Call basPrintFunction.FontWriteEx(e, sl, 1, ((X + bh + (hh * (i - 1))) / 10), (Y / 10), Mid$(printString, i, 1), printFont, FitBox, Width / 10, StringAlignment.Near, Height / 10, Alignment)
+                Call basPrintFunction.FontWriteEx(e, sl, 1, ((X + bh + (hh * (i - 1))) / 10), (Y / 10), Mid$(printString, i, 1), printFont, FitBox, Color, Width / 10, StringAlignment.Near, Height / 10, Alignment)
             Next
         Else
             fh = printFont.Height
@@ -608,14 +608,14 @@ Public Class PrintString
                 Else
                     bh = 0
                     hh = (Height - (fh * printString.Length)) / (printString.Length - 1)
-                    hh = hh - fh
+                    hh = hh + fh
                 End If
             End If
 
             '縦向きの場合は、行間を均等にする
             For i = 1 To printString.Length
                 '----- printFontサイズを超える（縦書き）　----------------
-                Call basPrintFunction.FontWriteEx(e, 1, sl, (X / 10), ((Y + (bh) + (hh * (i - 1))) / 10), Mid$(printString, i, 1), printFont, FitBox, Width / 10, Alignment, Height / 10, StringAlignment.Near)
+                Call basPrintFunction.FontWriteEx(e, 1, sl, (X / 10), ((Y + (bh) + (hh * (i - 1))) / 10), Mid$(printString, i, 1), printFont, FitBox, Color, Width / 10, Alignment, Height / 10, StringAlignment.Near)
             Next
         End If
 
