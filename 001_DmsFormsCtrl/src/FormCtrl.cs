@@ -89,7 +89,7 @@ namespace DmsFormsCtrl
         }
         #endregion
 
-        private System.Windows.Forms.Keys m_MoveFocusNextKey;
+        private System.Windows.Forms.Keys m_MoveFocusNextKey = System.Windows.Forms.Keys.Tab;
         [System.ComponentModel.DescriptionAttribute("フォーカスの移動に使うキーの設定。（次移動）"), System.ComponentModel.DefaultValue(9)]
         public System.Windows.Forms.Keys MoveFocusNextKey
         {
@@ -103,7 +103,7 @@ namespace DmsFormsCtrl
             }
         }
 
-        private System.Windows.Forms.Keys m_MoveFocusPrevKey;
+        private System.Windows.Forms.Keys m_MoveFocusPrevKey = System.Windows.Forms.Keys.Escape;
         [System.ComponentModel.DescriptionAttribute("フォーカスの移動に使うキーの設定。（前移動）"), System.ComponentModel.DefaultValue(27)]
         public System.Windows.Forms.Keys MoveFocusPrevKey
         {
@@ -168,7 +168,7 @@ namespace DmsFormsCtrl
         {
             if (this.MoveFocusNextEvent != null)
             {
-                this.MoveFocusNextEvent(this.ActiveControl, ref Cancel);
+                this.MoveFocusNextEvent(ctlForm, ref Cancel);
             }
         }
     }

@@ -12,8 +12,6 @@ namespace DmsFormsCtrl.Tests
 
             public KeyForm()
             {
-                MoveFocusNextKey = Keys.Enter;
-                MoveFocusPrevKey = Keys.Escape;
                 for (int i = 0; i < Boxes.Length; i++)
                 {
                     Boxes[i] = new TextBox { TabIndex = i, Top = i * 30 };
@@ -27,14 +25,14 @@ namespace DmsFormsCtrl.Tests
         }
 
         [Fact]
-        public void NextKeyMovesForwardWithoutWrappingAndPrevKeyMovesBack()
+        public void DefaultTabAndEscapeMoveForwardWithoutWrappingAndBack()
         {
             using (var form = new KeyForm())
             {
-                form.Press(Keys.Enter);
+                form.Press(Keys.Tab);
                 Assert.Same(form.Boxes[1], form.ActiveControl);
-                form.Press(Keys.Enter);
-                form.Press(Keys.Enter);
+                form.Press(Keys.Tab);
+                form.Press(Keys.Tab);
                 Assert.Same(form.Boxes[2], form.ActiveControl);
                 form.Press(Keys.Escape);
                 Assert.Same(form.Boxes[1], form.ActiveControl);
@@ -49,7 +47,7 @@ namespace DmsFormsCtrl.Tests
                 Control seen = null;
                 int nextCount = 0;
                 form.MoveFocusNext += (Control ctl, ref bool cancel) => { seen = ctl; nextCount++; cancel = true; };
-                form.Press(Keys.Enter);
+                form.Press(Keys.Tab);
                 Assert.Same(form.Boxes[0], seen);
                 Assert.Same(form.Boxes[0], form.ActiveControl);
 

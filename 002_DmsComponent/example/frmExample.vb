@@ -59,7 +59,7 @@ Public Class frmExample
         Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 64}
         AddButton(pnlButtons, "Add Group", Sub()
                                                NewNo += 1
-                                               tvSpiral.AddSpiral("Group " & NewNo, If(tvSpiral.GetSpiralID() > 0, 1, 0))
+                                               tvSpiral.AddSpiral("Group " & NewNo, Math.Max(tvSpiral.GetSpiralID(), 0))
                                            End Sub)
         AddButton(pnlButtons, "Add Item", Sub()
                                               NewNo += 1

@@ -88,6 +88,7 @@ Public Class AdjustPictureBox
             Next
         Next
 
+        ContrastBmp.Dispose()
         Image = CType(DestinationBmp, Image)
         Refresh()
     End Sub
@@ -119,6 +120,7 @@ Public Class AdjustPictureBox
             Next
         Next
 
+        BrightnessBmp.Dispose()
         Image = CType(DestinationBmp, Image)
         Me.Refresh()
     End Sub
@@ -170,6 +172,7 @@ Public Class AdjustPictureBox
             Next
         Next
 
+        CMYBmp.Dispose()
         Me.Image = CType(DestinationBmp, Image)
         Me.Refresh()
     End Sub
@@ -198,9 +201,8 @@ Public Class AdjustPictureBox
                 rgbTemp.B = col.B
 
                 hsvTemp = RGB2HSV(rgbTemp)
-                ' AdjustHSV clamps hue to 0..359 rather than wrapping it, so 350 + 30 gives 359,
-                ' not 20.
-                hsvTemp.H = hsvTemp.H + Hue
+                ' The hue wraps around the circle, so 350 + 30 gives 20.
+                hsvTemp.H = AdjustDegrees(hsvTemp.H + Hue)
                 ' S and V are on a 0..255 scale, so Saturation and Value are in those units, not
                 ' percentages. The sum is rounded to Integer before clamping.
                 hsvTemp.S = CType(hsvTemp.S + Saturation, Integer)
@@ -212,6 +214,7 @@ Public Class AdjustPictureBox
             Next
         Next
 
+        HSVBmp.Dispose()
         Me.Image = CType(DestinationBmp, Image)
         Me.Refresh()
     End Sub
@@ -342,7 +345,7 @@ Public Class AdjustPictureBox
     Private Function YUV2RGBgamma(ByVal YUV As YUV) As RGBgamma
         Dim rgbgammaTemp As RGBgamma
 
-        rgbgammaTemp.Rgamma = YUV.Y + YUV.V
+        rgbgammaTemp.Rgamma = CType(YUV.Y + 1.14 * YUV.V, Integer)
         rgbgammaTemp.Ggamma = CType(YUV.Y - 0.394 * YUV.U - 0.581 * YUV.V, Integer)
         rgbgammaTemp.Bgamma = CType(YUV.Y + 2.032 * YUV.U, Integer)
 
@@ -393,9 +396,9 @@ Public Class AdjustPictureBox
         rr = CType(RGB.R / 255, Single)
         gg = CType(RGB.G / 255, Single)
         bb = CType(RGB.B / 255, Single)
-        xyzTemp.X = CType(0.412453 * rr + 0.35758 * gg + 0.180423 * gg, Single)
-        xyzTemp.Y = CType(0.212671 * rr + 0.71516 * gg + 0.072169 * gg, Single)
-        xyzTemp.X = CType(0.019334 * rr + 0.119193 * gg + 0.950227 * gg, Single)
+        xyzTemp.X = CType(0.412453 * rr + 0.35758 * gg + 0.180423 * bb, Single)
+        xyzTemp.Y = CType(0.212671 * rr + 0.71516 * gg + 0.072169 * bb, Single)
+        xyzTemp.Z = CType(0.019334 * rr + 0.119193 * gg + 0.950227 * bb, Single)
         Return xyzTemp
     End Function
     Private Function XYZ2RGB(ByVal XYZ As XYZ) As RGB
@@ -445,13 +448,13 @@ Public Class AdjustPictureBox
             Deltab = (dblMax - bb) / (dblMax - dblMin)
             Select Case dblMax
                 Case rr
-                    hlsTemp.H = CType(Deltab - Deltag, Integer)
+                    hlsTemp.H = CType(60 * (Deltab - Deltag), Integer)
                 Case gg
-                    hlsTemp.H = CType(2 + Deltar - Deltab, Integer)
-                Case gg
-                    hlsTemp.H = CType(4 + Deltag - Deltar, Integer)
+                    hlsTemp.H = CType(60 * (2 + Deltar - Deltab), Integer)
+                Case bb
+                    hlsTemp.H = CType(60 * (4 + Deltag - Deltar), Integer)
             End Select
-            hlsTemp.H = AdjustDegrees(60 * hlsTemp.H)
+            hlsTemp.H = AdjustDegrees(hlsTemp.H)
         End If
 
         Return hlsTemp
@@ -494,16 +497,16 @@ Public Class AdjustPictureBox
 
         HLS2RGB = rgbTemp
     End Function
-    Private Function GetRGBvalue(ByVal h As Integer, ByVal max As Single, ByVal min As Single) As Integer
+    Private Function GetRGBvalue(ByVal h As Integer, ByVal max As Single, ByVal min As Single) As Single
         Select Case h
             Case Is < 60
-                GetRGBvalue = CType(min + (max - min) * h / 60, Integer)
+                GetRGBvalue = CType(min + (max - min) * h / 60, Single)
             Case Is < 180
-                GetRGBvalue = CType(max, Integer)
+                GetRGBvalue = max
             Case Is < 240
-                GetRGBvalue = CType(min + (max - min) * (240 - h) / 60, Integer)
+                GetRGBvalue = CType(min + (max - min) * (240 - h) / 60, Single)
             Case Else
-                GetRGBvalue = CType(min, Integer)
+                GetRGBvalue = min
         End Select
     End Function
 

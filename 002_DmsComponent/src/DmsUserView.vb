@@ -24,7 +24,7 @@ Public Class DmsUserView
             m_MoveFocusNextKey = Value
         End Set
     End Property
-    Private m_MoveFocusNextKey As Keys
+    Private m_MoveFocusNextKey As Keys = Keys.Tab
     Event MoveFocusNext(ByVal ctlForm As Control, ByRef Cancel As Boolean)
 
     Event MoveFocusPrev(ByVal ctlForm As Control, ByRef Cancel As Boolean)
@@ -38,7 +38,7 @@ Public Class DmsUserView
             Me.m_MoveFocusPrevKey = Value
         End Set
     End Property
-    Private m_MoveFocusPrevKey As Keys
+    Private m_MoveFocusPrevKey As Keys = Keys.Escape
 
     Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
         ' CancelがFalseで呼ばれると

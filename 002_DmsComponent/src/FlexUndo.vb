@@ -77,9 +77,9 @@ Public Class FlexUndo
 #Region "Operation 一連の動作の開始"
     '一連の動作の開始
     Public Sub BeginEdit(ByVal OperationTitle As String)
+        ' An operation still open is closed, and a new one starts.
         If OperationFlg Then
             OperationFlg = False
-            Exit Sub
         End If
 
         OperationFlg = True
@@ -362,7 +362,7 @@ Public Class FlexUndo
 
         rOperationRow("FlgUndo") = True
 
-        Return -1
+        Return Status
     End Function
 #End Region
 
@@ -499,7 +499,7 @@ Public Class FlexUndo
 
         RedoRow("FlgUndo") = False
 
-        Return Excellence
+        Return Status
 
     End Function
 
@@ -660,8 +660,9 @@ Public Class FlexUndo
 
         ' Xml データを暗号化ストリームに渡して保存する。
         Dim rd As New RijndaelManaged
+        Dim fout As FileStream
         Try
-            Dim fout As New FileStream(filePath, FileMode.Create)
+            fout = New FileStream(filePath, FileMode.Create)
             Dim encStream As New CryptoStream( _
                 fout, _
                 rd.CreateEncryptor(bytKey, bytIV), _
@@ -676,6 +677,10 @@ Public Class FlexUndo
             Console.WriteLine(ex.Message)
             Console.WriteLine(ex.StackTrace)
 
+            If Not fout Is Nothing Then
+                fout.Close()
+            End If
+
         End Try
 
     End Sub
@@ -685,9 +690,10 @@ Public Class FlexUndo
     Public Sub ReadXmlSecurity(ByVal filePath As String)
 
         Dim rd As New RijndaelManaged
+        Dim fin As FileStream
         Try
 
-            Dim fin As New FileStream( _
+            fin = New FileStream( _
                 filePath, _
                 FileMode.Open, _
                 FileAccess.Read)
@@ -706,6 +712,10 @@ Public Class FlexUndo
         Catch ex As Exception
             Console.WriteLine(ex.Message)
             Console.WriteLine(ex.StackTrace)
+
+            If Not fin Is Nothing Then
+                fin.Close()
+            End If
 
         End Try
 

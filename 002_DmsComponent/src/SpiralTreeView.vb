@@ -309,7 +309,7 @@ Public Class SpiralTreeView
 #End Region
 
 #Region "ノードラベル文字編集コントロール"
-    Private Sub SpiralTreeView_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles Me.BeforeLabelEdit
+    Private Sub SpiralTreeView_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs)
         ' Comparing a string to Nothing with = is also true for an empty string, so a node with an
         ' empty path cannot be renamed.
         If e.Node.FullPath = Nothing Then
@@ -317,7 +317,7 @@ Public Class SpiralTreeView
         End If
     End Sub
 
-    Private Sub SpiralTreeView_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles Me.AfterLabelEdit
+    Private Sub SpiralTreeView_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs)
         ' Label is Nothing when the edit was cancelled, and then no row is touched. Cancelling on
         ' False keeps the old text when the new name clashes with a sibling.
         If e.Label IsNot Nothing Then
@@ -354,7 +354,7 @@ Public Class SpiralTreeView
             SpiralRow = SpiralTable.Select(strSelect)
             ' The new name must not already exist among the group's siblings, the rows sharing its
             ' parent position, since rows are found by name path.
-            strSelect = SpiralNameColumn & " = '" & NodeName & "' AND " & SpiralPositionColumn & " = '" & SpiralRow(0).Item(SpiralPositionColumn) & "'"
+            strSelect = SpiralNameColumn & " = '" & Replace(NodeName, "'", "''") & "' AND " & SpiralPositionColumn & " = '" & SpiralRow(0).Item(SpiralPositionColumn) & "'"
             Dim SpiralSelectRow() As DataRow = SpiralTable.Select(strSelect)
             ' 選択されているSpiralの場合
             If SpiralSelectRow.Length = 0 Then
@@ -369,13 +369,13 @@ Public Class SpiralTreeView
             ' 選択されているItemの場合
             If itemID > 0 Then
                 ' Same uniqueness rule among the items of one group.
-                strSelect = ItemPositionColumn & " = '" & itemID & "' AND " & ItemNameColumn & " = '" & NodeName & "'"
+                strSelect = ItemPositionColumn & " = '" & itemID & "' AND " & ItemNameColumn & " = '" & Replace(NodeName, "'", "''") & "'"
                 ItemRow = ItemTable.Select(strSelect)
                 ' 選択されているItemの場合
                 If ItemRow.Length = 0 Then
                     ' Finds the row by its current label, the last path element, which is the
                     ' item's own name at any depth.
-                    strSelect = ItemPositionColumn & " = '" & itemID & "' AND " & ItemNameColumn & " = '" & Name(Name.Length - 1) & "'"
+                    strSelect = ItemPositionColumn & " = '" & itemID & "' AND " & ItemNameColumn & " = '" & Replace(Name(Name.Length - 1), "'", "''") & "'"
                     ItemRow = ItemTable.Select(strSelect)
                     RenameItemRow(ItemRow(0), NodeName)
                     Me.SelectedNode.Text = NodeName
@@ -535,7 +535,7 @@ Public Class SpiralTreeView
                 strSelect = SpiralIDColumn & " = '" & spiralID & "'"
                 Dim ItemRow() As DataRow
                 ItemRow = ItemTable.Select(ItemNameColumn & " = '" & _
-                                       NodeFullPath(NodeFullPath.Length - 1) & "' AND " & _
+                                       Replace(NodeFullPath(NodeFullPath.Length - 1), "'", "''") & "' AND " & _
                                        ItemPositionColumn & " = " & itemID)
 
 
@@ -693,7 +693,7 @@ Public Class SpiralTreeView
     ''' <summary>
     ''' Despite the parameter names, parentNode is the dragged node and childNode is the drop
     ''' target. Returns True when the drop must be refused: the target is an item (ID below 0), it
-    ''' already has a same-named child, or it already is the dragged node's parent.
+    ''' already has a same-named child, or it lies anywhere under the dragged node.
     ''' </summary>
     Private Function IsChildNode(ByVal parentNode As TreeNode, ByVal childNode As TreeNode) As Boolean
         If GetTargetID(childNode) < 0 Then
@@ -703,7 +703,7 @@ Public Class SpiralTreeView
             Return True
         End If
 
-        If childNode.Parent Is parentNode Then
+        If childNode.FullPath.StartsWith(parentNode.FullPath & PathSeparator) Then
             Return True
         End If
         Return False
@@ -726,14 +726,14 @@ Public Class SpiralTreeView
             If ItemTable Is Nothing Then
                 Return True
             End If
-            itemRow = ItemTable.Select(ItemPositionColumn & " = '" & childID & "' AND " & ItemNameColumn & " = '" & parentNode.Text & "'")
+            itemRow = ItemTable.Select(ItemPositionColumn & " = '" & childID & "' AND " & ItemNameColumn & " = '" & Replace(parentNode.Text, "'", "''") & "'")
             If itemRow.Length = 0 Then
                 Return False
             Else
                 Return True
             End If
         Else
-            itemRow = SpiralTable.Select(SpiralPositionColumn & " = '" & childID & "' AND " & SpiralNameColumn & " = '" & parentNode.Text & "'")
+            itemRow = SpiralTable.Select(SpiralPositionColumn & " = '" & childID & "' AND " & SpiralNameColumn & " = '" & Replace(parentNode.Text, "'", "''") & "'")
             If itemRow.Length = 0 Then
                 Return False
             Else
@@ -1426,15 +1426,13 @@ Public Class SpiralTreeView
     ''' <remarks></remarks>
     Public Sub AddSpiral(ByVal newName As String, ByVal parentPosition As Integer)
         Dim row As DataRow
-        ' Only zero versus nonzero matters here. A nonzero value makes the new group a child of
-        ' the selected group, not of the given ID.
+        ' Zero adds a top-level group; any other value is the parent group's ID.
         If parentPosition = 0 Then
 
             row = Me.SpiralTable.NewRow
 
-            ' A new ID is the row count plus one: with 5 rows the new ID is 6. It stays unique
-            ' only while existing IDs never exceed the row count.
-            row.Item(SpiralIDColumn) = Me.SpiralTable.Rows.Count + 1
+            ' A new ID is the largest ID plus one, or 1 in an empty table.
+            row.Item(SpiralIDColumn) = Val(Me.SpiralTable.Compute("Max(" & SpiralIDColumn & ")", Nothing).ToString) + 1
             row.Item(SpiralNameColumn) = newName
             row.Item(SpiralPositionColumn) = 0
 
@@ -1442,11 +1440,11 @@ Public Class SpiralTreeView
             Undo.AddRow(SpiralIDColumn, row)
             Undo.EndEdit()
         Else
-            Dim parentID As Integer = Me.GetSpiralID()
+            Dim parentID As Integer = parentPosition
 
             row = Me.SpiralTable.NewRow
 
-            row.Item(SpiralIDColumn) = Me.SpiralTable.Rows.Count + 1
+            row.Item(SpiralIDColumn) = Val(Me.SpiralTable.Compute("Max(" & SpiralIDColumn & ")", Nothing).ToString) + 1
             row.Item(SpiralNameColumn) = newName
             row.Item(SpiralPositionColumn) = parentID
 
@@ -1467,15 +1465,17 @@ Public Class SpiralTreeView
 
         Dim row As DataRow = Me.ItemTable.NewRow
 
-        ' Uses the same row-count-plus-one ID rule as AddSpiral. The item is placed under the
+        ' Uses the same largest-ID-plus-one rule as AddSpiral. The item is placed under the
         ' selected group.
-        row.Item(ItemIDColumn) = Me.ItemTable.Rows.Count + 1
+        row.Item(ItemIDColumn) = Val(Me.ItemTable.Compute("Max(" & ItemIDColumn & ")", Nothing).ToString) + 1
         row.Item(ItemNameColumn) = newName
         row.Item(ItemPositionColumn) = parentID
 
         Undo.BeginEdit(AddNodeUndo)
         Undo.AddRow(ItemIDColumn, row)
         Undo.EndEdit()
+        ' The undo log adds a copy of row; that copy is the table's last row.
+        Return Me.ItemTable.Rows(Me.ItemTable.Rows.Count - 1)
     End Function
 #End Region
 
@@ -1494,7 +1494,7 @@ Public Class SpiralTreeView
 
         Dim spiralID As Integer = GetSpiralID()
         ' An item row is deleted and its node removed here. For a group, the rows of the whole
-        ' subtree are deleted, but the tree node is left in place.
+        ' subtree are deleted and its node removed.
         If spiralID < 0 Then
             Dim ItemRow As DataRow = Me.GetSelectItemRow()
             Undo.DeleteRow(ItemIDColumn, ItemRow)
@@ -1504,6 +1504,8 @@ Public Class SpiralTreeView
             Dim SpiralRow As DataRow = GetSelectSpiralRow()
             DelUnderItem(GetSpiralID())
             Undo.DeleteRow(SpiralIDColumn, SpiralRow)
+
+            Me.SelectedNode.Remove()
         End If
 
         'Undo終了
@@ -1633,15 +1635,14 @@ Public Class SpiralTreeView
         Dim SpiralRow() As DataRow
         Dim localNodeName() As String
         Dim strSelect As String
-        ' Any exception in the lookup is swallowed, such as a name with a single quote that breaks
-        ' the filter text. The function then returns 0, which is neither a valid ID nor the -1
-        ' not-found value.
+        ' Quotes in a name are doubled for the filter text. Any exception in the lookup, such as
+        ' for an empty path, is swallowed, and the function then returns 0, the top level.
         Try
 
             Dim SpiralID As Integer
             'InIndexまでの走査を実行
             strSelect = SpiralPositionColumn + " = 0 AND " + _
-                        SpiralNameColumn + " = '" + NodeName(0) + "'"
+                        SpiralNameColumn + " = '" + Replace(NodeName(0), "'", "''") + "'"
             SpiralRow = SpiralTable.Select(strSelect)
             If NodeName.Length = 1 Then
                 'InIndexの場合の処理
@@ -1864,7 +1865,7 @@ Public Class SpiralTreeView
             Dim parentID As Integer = GetSpiralParentID()
             ' An item is identified by its owning group ID together with its name.
             Dim strSelect As String = ItemPositionColumn + " = " + CStr(GetSpiralParentID()) + " AND " + _
-                                          ItemNameColumn + " = '" + NodeName(NodeName.Length - 1) + "'"
+                                          ItemNameColumn + " = '" + Replace(NodeName(NodeName.Length - 1), "'", "''") + "'"
 
             ItemRow = ItemTable.Select(strSelect)
             If ItemRow.Length = 0 Then

@@ -129,6 +129,8 @@ Public Module basPrintFunction
     drawStringFormat.LineAlignment = lineAlignment
     
     e.Graphics.DrawString(PrintStr, drawFont, drawBrush, drawRectangle, drawStringFormat)
+    drawBrush.Dispose()
+    drawStringFormat.Dispose()
   End Sub
   
   ''' <summary>
@@ -161,6 +163,8 @@ Public Module basPrintFunction
     drawStringFormat.Alignment = stringAlignment
     drawStringFormat.LineAlignment = lineAlignment
     e.Graphics.DrawString(PrintStr, drawFont, drawBrush, drawRectangle, drawStringFormat)
+    drawBrush.Dispose()
+    drawStringFormat.Dispose()
     ' This goes back to identity, and a transform set before this call is not restored.
     e.Graphics.ResetTransform()
   End Sub

@@ -40,7 +40,7 @@ Public Class clsComboBox
                     End If
                 Next
             End If
-            If Chk = True Then
+            If Chk = True AndAlso Not Me.OrIsDBNull(dRow(i)(Node)) Then
                 cmbBox.Items.Add(dRow(i)(Node))
             End If
         Next

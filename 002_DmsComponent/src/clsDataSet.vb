@@ -65,9 +65,9 @@ Public Class clsDataSet
         Return False
       End If
       If ShowMessage = True Then
+        MsgFlg = True
         MsgThread = New Thread(AddressOf Me.WritingMessage)
         MsgThread.Start()
-        MsgFlg = True
       End If
 
       fs = New FileStream(filePath, FileMode.Create)
@@ -92,6 +92,9 @@ Public Class clsDataSet
 
       If Not Cst Is Nothing Then
         Cst.Close()
+      End If
+      If Not fs Is Nothing Then
+        fs.Close()
       End If
 
       MsgFlg = False
@@ -154,9 +157,9 @@ Public Class clsDataSet
         Return False
       End If
       If ShowMessage = True Then
+        MsgFlg = True
         MsgThread = New Thread(AddressOf Me.ReadingMessage)
         MsgThread.Start()
-        MsgFlg = True
       End If
 
       fs = New FileStream(filePath, FileMode.Open, FileAccess.Read)

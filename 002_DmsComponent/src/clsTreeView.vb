@@ -72,7 +72,7 @@ Public Class clsTreeView
         For i = 0 To NodeName.Length - 2
             NextNode(i) = NodeName(i + 1)
         Next
-        If NextNode(0) Is Nothing Then
+        If NextNode(0) Is Nothing OrElse iTreeNode Is Nothing Then
             TNode = iTreeNode
             Exit Sub
         End If
@@ -95,7 +95,7 @@ Public Class clsTreeView
         For i = 0 To NodeName.Length - 2
             NextNode(i) = NodeName(i)
         Next
-        If NextNode(i - 1) Is Nothing Then
+        If NextNode(i - 1) Is Nothing OrElse iTreeNode Is Nothing Then
             TNode = iTreeNode
             Exit Sub
         End If
@@ -121,6 +121,7 @@ Public Class clsTreeView
         For Count = NodeName.Length - 1 To 0 Step -1
             If Count = NodeName.Length - 1 Then
                 wTreeView.SelectedNode = NodeSelectNormal(wTreeView.Nodes, NodeName)
+                If wTreeView.SelectedNode Is Nothing Then Exit For
                 wTreeView.SelectedNode.Remove()
                 RemoveNodes = True
             Else

@@ -35,6 +35,10 @@ Public Class ComponentTests
         pic.ChangeHSV(0, 0, -100)
         Assert.Equal(100, CInt(Pixel(pic).G))
         Assert.True(Pixel(pic).R < 100)
+        ' The hue turns round the circle: 340 + 40 gives 20, an orange.
+        pic.Image = Solid(Color.FromArgb(255, 0, 85))
+        pic.ChangeHSV(40, 0, 0)
+        Assert.True(Pixel(pic).G > 50 AndAlso Pixel(pic).B < 10, Pixel(pic).ToString())
     End Sub
 
     <Fact>
@@ -109,15 +113,15 @@ Public Class ComponentTests
     <Fact>
     Public Sub DmsUserViewMovesFocusOnItsKeysUnlessCancelled()
         Using frm As New Form
-            Dim view As New KeyView With {.MoveFocusNextKey = Keys.Enter, .MoveFocusPrevKey = Keys.Escape}
+            Dim view As New KeyView
             Dim boxes() As TextBox = {New TextBox With {.TabIndex = 0}, New TextBox With {.TabIndex = 1, .Top = 30}}
             view.Controls.AddRange(boxes)
             frm.Controls.Add(view)
             frm.Show()
             view.ActiveControl = boxes(0)
-            view.Press(Keys.Enter)
+            view.Press(Keys.Tab)
             Assert.Same(boxes(1), view.ActiveControl)
-            view.Press(Keys.Enter)
+            view.Press(Keys.Tab)
             Assert.Same(boxes(1), view.ActiveControl)
             AddHandler view.MoveFocusPrev, Sub(ctl As Control, ByRef Cancel As Boolean) Cancel = True
             view.Press(Keys.Escape)
@@ -219,6 +223,9 @@ Public Class ComponentTests
         Assert.Same(leaf, helper.NodeSelectNormal(tv.Nodes, New String() {"A", "B", "C"}))
         Assert.Same(leaf, helper.NodeSelectRevers(tv.Nodes, New String() {"C", "B", "A"}))
         Assert.Equal("A\B", helper.NodeSelectNormal(tv.Nodes, New String() {"A", "B", Nothing}).FullPath)
+        Assert.Null(helper.NodeSelectNormal(tv.Nodes, New String() {"X", "B"}))
+        Assert.Null(helper.NodeSelectRevers(tv.Nodes, New String() {"B", "X"}))
+        Assert.False(helper.RemoveNormal(tv, New String() {"A", "X"}))
 
         Assert.True(helper.RemoveNormal(tv, New String() {"A", "B", "C"}))
         Assert.Equal(1, helper.NodeSelectNormal(tv.Nodes, New String() {"A", "B"}).Nodes.Count)
@@ -244,8 +251,10 @@ Public Class ComponentTests
         Assert.Equal(5.08F, orConvert.Unit.Length(2, orConvert.Unit.inch, orConvert.Unit.cm), 3)
         Assert.Equal(#12/31/2026 9:30:00 PM#, orConvert.Time.TimeZone(#1/1/2027 12:00:00 PM#, 9.5, -5))
         Assert.Equal(#1/1/2027 11:00:00 PM#, orConvert.Time.TimeZone(#12/31/2026 11:00:00 PM#, orConvert.Time.cIDLW, orConvert.Time.cIDLE))
-        Assert.StartsWith("Fri, 1 Jan 2027 ", orConvert.Time.HttpTimeString(#1/1/2027 9:00:00 AM#, 9))
-        Assert.EndsWith(" GMT", orConvert.Time.HttpTimeString(#1/1/2027 9:00:00 AM#, 9))
+        Dim oldCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Assert.Equal("Fri, 1 Jan 2027 13:05:09 GMT", orConvert.Time.HttpTimeString(#1/1/2027 10:05:09 PM#, 9))
+        Threading.Thread.CurrentThread.CurrentCulture = oldCulture
         Assert.Equal("Friday", orConvert.Time.GetWeekString(#1/1/2027#))
         Assert.Equal("January", orConvert.Time.GetMonthString(#1/1/2027#))
 

@@ -41,7 +41,7 @@ Public Class FlexUndoTests
         Assert.Equal(New String() {"add", "modify", "delete"}, undo.GetOperation().Select(Function(r) CStr(r("OperationTitle"))).ToArray())
 
         Assert.Equal(3, undo.GetUndoNo())
-        undo.Undo(3)
+        Assert.Equal(0, undo.Undo(3))
         Assert.Equal(New String() {"Amy", "Bob", "Cid", "Dan"}, Names())
         Assert.Equal(2, undo.GetUndoNo())
         undo.Undo(2)
@@ -62,11 +62,18 @@ Public Class FlexUndoTests
     End Sub
 
     <Fact>
-    Public Sub EditsOutsideBeginEditAreNeitherAppliedNorRecorded()
+    Public Sub EditsOutsideBeginEditAreDroppedAndBeginEditOnAnOpenOneStartsAnother()
         Dim undo As FlexUndo = NewUndo(dst)
         undo.AddRow("ItemID", NewItem(4, "Dan"))
         Assert.Equal(3, tblItem.Rows.Count)
         Assert.Empty(undo.GetOperation())
+
+        undo.BeginEdit("open")
+        undo.BeginEdit("add")
+        undo.AddRow("ItemID", NewItem(4, "Dan"))
+        undo.EndEdit()
+        Assert.Equal(4, tblItem.Rows.Count)
+        Assert.Equal("add", undo.GetOperation().Last()("OperationTitle"))
     End Sub
 
     <Fact>

@@ -108,6 +108,13 @@ Public Class PrintTests
         g.Clear(Color.White)
         evtaVo.PrintString.Layout(e, "AB", 10, 10, 40, 150, font, False, Color.Black)
         Assert.InRange(Ink().Height, 120, 160)
+        ' A single character starts at the box's start, across and down.
+        g.Clear(Color.White)
+        evtaVo.PrintString.Layout(e, "A", 10, 10, 300, 40, font, True)
+        Assert.InRange(Ink().Left, 10, 20)
+        g.Clear(Color.White)
+        evtaVo.PrintString.Layout(e, "A", 10, 10, 40, 150, font, False)
+        Assert.InRange(Ink().Top, 10, 20)
     End Sub
 
     <Fact>

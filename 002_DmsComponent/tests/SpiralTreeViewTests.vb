@@ -78,7 +78,10 @@ Public Class SpiralTreeViewTests
 
     <Fact>
     Public Sub LabelEditRenamesRowsStraightWithoutUndoAndRefusesASiblingsName()
+        Dim Cancelled As Boolean
+        AddHandler tv.AfterLabelEdit, Sub(s, e) Cancelled = e.CancelEdit
         Assert.True(tv.EditLabel(Node("Sales\Tokyo\Bob"), "Bea"))
+        Assert.False(Cancelled)
         Assert.Equal("Bea", Cell("Item", "ItemID = 2", "ItemName"))
         Assert.Equal("Bea", Node("Sales\Tokyo\Bea").Text)
         Assert.False(tv.EditLabel(Node("Sales\Tokyo\Bea"), "Ann"))
@@ -88,6 +91,11 @@ Public Class SpiralTreeViewTests
         Assert.Equal("Kobe", Cell("Spiral", "SpiralID = 4", "SpiralName"))
         Assert.False(tv.EditLabel(Node("Sales\Kobe"), "Tokyo"))
         Assert.Equal("Kobe", Cell("Spiral", "SpiralID = 4", "SpiralName"))
+
+        ' A quote in a name is taken as text.
+        Assert.True(tv.EditLabel(Node("Dev"), "R'D"))
+        Assert.True(tv.EditLabel(Node("R'D\Cid"), "D'Arcy"))
+        Assert.Equal("D'Arcy", Cell("Item", "ItemID = 3", "ItemName"))
     End Sub
 
     <Fact>
@@ -105,6 +113,9 @@ Public Class SpiralTreeViewTests
     Public Sub DropIsRefusedOntoItemsTheParentAndSameNamedGroups()
         Assert.Equal(DragDropEffects.None, tv.DragOnto(Node("Sales\Osaka"), Node("Dev\Cid"), 0).Effect)
         Assert.Equal(DragDropEffects.None, tv.DragOnto(Node("Sales\Osaka"), Node("Sales"), 0).Effect)
+        dst.Tables("Spiral").Rows.Add(6, 1, "Ginza", 3)
+        Node("Sales\Tokyo").Nodes.Add("Ginza")
+        Assert.Equal(DragDropEffects.None, tv.DragOnto(Node("Sales"), Node("Sales\Tokyo\Ginza"), 0).Effect)
         dst.Tables("Spiral").Rows.Add(5, 1, "Osaka", 2)
         Assert.Equal(DragDropEffects.None, tv.DragOnto(Node("Sales\Osaka"), Node("Dev"), 0).Effect)
         Assert.Equal(DragDropEffects.Copy, tv.DragOnto(Node("Sales\Tokyo\Ann"), Node("Dev"), 8).Effect)
@@ -152,7 +163,7 @@ Public Class SpiralTreeViewTests
         tv.AddSpiral("Legal", 0)
         Assert.Equal(0, Cell("Spiral", "SpiralName = 'Legal'", "ParentID"))
         tv.SelectedNode = Node("Dev")
-        tv.AddSpiral("QA", 1)
+        tv.AddSpiral("QA", 2)
         Assert.Equal(2, Cell("Spiral", "SpiralName = 'QA'", "ParentID"))
         tv.AddItem("Eve")
         Assert.Equal(2, Cell("Item", "ItemName = 'Eve'", "SpiralID"))
@@ -164,10 +175,18 @@ Public Class SpiralTreeViewTests
 
         tv.SelectedNode = Node("Sales")
         tv.DeleteUnder()
+        Assert.Null(Node("Sales"))
         Assert.Equal(New String() {"Dev", "Legal", "QA"}, dst.Tables("Spiral").Select(Nothing, "SpiralName").Select(Function(r) CStr(r("SpiralName"))).ToArray())
         Assert.Equal(New String() {"Cid", "Eve"}, dst.Tables("Item").Select(Nothing, "ItemName").Select(Function(r) CStr(r("ItemName"))).ToArray())
         tv.Undo.Undo(tv.Undo.GetUndoNo())
         Assert.Equal(6, dst.Tables("Spiral").Select().Length)
+
+        ' Once the deleted rows are gone, a new row still takes an ID nobody holds.
+        tv.SelectedNode = Node("Dev")
+        tv.DeleteUnder()
+        dst.AcceptChanges()
+        tv.AddSpiral("Ops", 0)
+        Assert.Single(dst.Tables("Spiral").Select("SpiralID = 6"))
     End Sub
 
     <Fact>

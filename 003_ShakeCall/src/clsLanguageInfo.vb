@@ -443,9 +443,8 @@ Public Class clsLanguageInfo
     End Function
 
     ''' <summary>
-    ''' Maps back only codes 1 to 3; the NoCopy label and any unmatched text give 0, the Integer
-    ''' default. Each Case runs a fresh dataset lookup, in order, so if two labels are equal the
-    ''' earlier Case wins.
+    ''' Inverse of getCopyType; text matching no label gives 0, the Integer default. Each Case runs
+    ''' a fresh dataset lookup, in order, so if two labels are equal the earlier Case wins.
     ''' </summary>
     Public Shared Function setCopyType(ByVal CopyType As String) As Integer
         Select Case CopyType
@@ -455,6 +454,8 @@ Public Class clsLanguageInfo
                 Return 2
             Case ControlFiles()     '制御ファイル
                 Return 3
+            Case NoCopy()       '非コピー
+                Return 4
         End Select
     End Function
 

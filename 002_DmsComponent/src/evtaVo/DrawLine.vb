@@ -18,6 +18,7 @@ Namespace evtaVo
     PenStyle.Width = LineWidth
     PrintLineFill(e, X, Y, Width, Height, 0, FillColor)
     PrintLineBox(e, X, Y, Width, Height, PenStyle)
+    PenStyle.Dispose()
   End Sub
   
   Public Shared Sub BoxFill(ByVal e As PrintPageEventArgs, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single, ByVal LineWidth As Single, ByVal FillColor As Color)
@@ -25,6 +26,7 @@ Namespace evtaVo
     PenStyle.Width = LineWidth
     PrintLineFill(e, X, Y, Width, Height, 0, FillColor)    
     PrintLineBox(e, X, Y, Width, Height, PenStyle)
+    PenStyle.Dispose()
   End Sub
   
   ''' <summary>
@@ -39,12 +41,14 @@ Namespace evtaVo
     Dim PenStyle As New Drawing.Pen(PenColor)
     PenStyle.Width = LineWidth
     PrintLineBox(e, X, Y, Width, Height, PenStyle)
+    PenStyle.Dispose()
   End Sub
 
   Public Shared Sub Box(ByVal e As PrintPageEventArgs, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single, ByVal LineWidth As Single)
     Dim PenStyle As New Drawing.Pen(Color.Black)
     PenStyle.Width = LineWidth
     PrintLineBox(e, X, Y, Width, Height, PenStyle)
+    PenStyle.Dispose()
   End Sub
 
   Public Shared Sub Box(ByVal e As PrintPageEventArgs, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single, ByVal penStyle As Pen)
@@ -55,12 +59,14 @@ Namespace evtaVo
     Dim LineStyle As New Drawing.Pen(PenColor)
     LineStyle.Width = LineWidth
     LineWrite(e, X, Y, Width, Height, LineStyle)
+    LineStyle.Dispose()
   End Sub
     
   Public Shared Sub Line(ByVal e As PrintPageEventArgs, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single, ByVal LineWidth As Single)
     Dim LineStyle As Drawing.Pen = New Pen(Color.Black)
     LineStyle.Width = LineWidth
     LineWrite(e, X, Y, Width, Height, LineStyle)
+    LineStyle.Dispose()
   End Sub
 
   Public Shared Sub Line(ByVal e As PrintPageEventArgs, ByVal X As Single, ByVal Y As Single, ByVal Width As Single, ByVal Height As Single, ByVal penStyle As Pen)
@@ -80,6 +86,7 @@ Namespace evtaVo
   Private Shared Sub PrintLineFill(ByVal e As PrintPageEventArgs, ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single, ByVal Linewidth As Single, ByVal Color As Color)
     Dim drawBrush As New SolidBrush(Color)
     e.Graphics.FillRectangle(drawBrush, x, y, width, height)
+    drawBrush.Dispose()
   End Sub
 
   ''' <summary>

@@ -13,7 +13,7 @@ Namespace evtaVo
   ''' Shared defaults for the Standard overload without font and color; setting them changes every
   ''' later call.
   ''' </summary>
-  Private Shared _SignFont As Font = New Font("ＭＳ 明朝", orConvert.Unit.Length(12, orConvert.Unit.point, orConvert.Unit.mm), FontStyle.Bold, GraphicsUnit.Point)
+  Private Shared _SignFont As Font = New Font("ＭＳ 明朝", orConvert.Unit.Length(12, orConvert.Unit.point, orConvert.Unit.mm), FontStyle.Bold, GraphicsUnit.Millimeter)
   Private Shared _SignColor As Color = Color.Black
   
   Public Shared Property SignFont() As Font
@@ -90,6 +90,7 @@ Namespace evtaVo
       FontWriteEx(e, X / 10 / fontWidthRate, (Y + orgsingleHight) / 10, printSign, downScaleFont, True, Color, Width / 10 / fontWidthRate, HorizontalAlignment, Height / 10, VerticalAlignment)
       ' Any transform set before Standard is lost here.
       e.Graphics.ResetTransform()
+      downScaleFont.Dispose()
       
     End If
   End Sub

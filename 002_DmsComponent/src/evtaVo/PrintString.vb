@@ -50,6 +50,7 @@ Public Class PrintString
             ' the original size.
             printFont = New System.Drawing.Font(printFont.Name, CType(printFont.Size * signSize, Single), printFont.Style, GraphicsUnit.Pixel)
             Call StandardBase(e, signString, X, Y, (Width - signWidth), Height, printFont, True, Color.Black, StringAlignment.Near, VerticalAlignment, False)
+            printFont.Dispose()
 
         Else
 
@@ -86,6 +87,7 @@ Public Class PrintString
 
             printFont = New System.Drawing.Font(printFont.Name, CType(printFont.Size * signSize, Single), printFont.Style, GraphicsUnit.Pixel)
             Call StandardBase(e, signString, X, Y, (Width - signWidth), Height, printFont, True, Color, StringAlignment.Near, VerticalAlignment, False)
+            printFont.Dispose()
 
         Else
 
@@ -129,6 +131,7 @@ Public Class PrintString
             ' The marker box is narrowed by the measured width of the digits, so the right-aligned
             ' marker is pushed left by that width.
             Call StandardBase(e, signString, X, Y, (Width - signWidth), Height, printFont, True, Color.Black, StringAlignment.Far, VerticalAlignment, False)
+            printFont.Dispose()
 
         Else
 
@@ -170,6 +173,7 @@ Public Class PrintString
 
             printFont = New System.Drawing.Font(printFont.Name, CType(printFont.Size * signSize, Single), printFont.Style, GraphicsUnit.Pixel)
             Call StandardBase(e, signString, X, Y, (Width - signWidth), Height, printFont, True, Color, StringAlignment.Far, VerticalAlignment, False)
+            printFont.Dispose()
 
         Else
 
@@ -356,9 +360,9 @@ Public Class PrintString
                 aw = Measure.StringWidth(e, "＠", printFont)
                 ' Even spacing uses the width of '＠' as the cell, so the first character starts at
                 ' X and the last cell ends at X + Width. Example: Width 300, '＠' 40 and 5
-                ' characters give fs = 65, with starts at 0, 65, 130, 195 and 260. This divides by
-                ' length minus one, so it needs at least two characters.
-                fs = (Width - aw) / (printString.Length - 1)
+                ' characters give fs = 65, with starts at 0, 65, 130, 195 and 260. A single
+                ' character starts at X.
+                fs = (Width - aw) / Math.Max(printString.Length - 1, 1)
             End If
             ' Across, sl goes in the first scale argument and 1 in the second; the portrait loop
             ' below swaps them.
@@ -372,12 +376,12 @@ Public Class PrintString
                 sl = Height / (fw * printString.Length)
                 fs = Height / printString.Length
             Else
-                fs = (Height - fw * sl) / (printString.Length - 1)
+                fs = (Height - fw * sl) / Math.Max(printString.Length - 1, 1)
             End If
             ' The portrait loop steps by this value: the first character starts at Y and the last
             ' starts fw * sl above the bottom. Example: Height 400, fw 40, sl 1 and 5 characters
             ' give fs = 90.
-            fs = (Height - fw * sl) / (printString.Length - 1)
+            fs = (Height - fw * sl) / Math.Max(printString.Length - 1, 1)
 
             '縦向きの場合は、行間を均等にする
             For i = 1 To printString.Length
@@ -456,16 +460,15 @@ Public Class PrintString
             ' Width minus BlankLength on each side.
             If Width - BlankLength * 2 < fw Then
                 sl = (Width - BlankLength * 2) / fw
-                fs = Width / printString.Length
+                fs = (Width - BlankLength * 2) / printString.Length
                 '縮小すると若干左に寄るため
                 X = X - (Measure.StringWidth(e, "＠", printFont) * 0.1 * sl)
             Else
                 aw = Measure.StringWidth(e, "＠", printFont)
                 ' The same spacing as Layout, but inside a BlankLength margin at each end.
                 ' Example: Width 300, BlankLength 20, '＠' 40 and 5 characters give fs = 55;
-                ' characters start at X + 20 and the last cell ends at X + 280. This also needs at
-                ' least two characters.
-                fs = (Width - BlankLength * 2 - aw) / (printString.Length - 1)
+                ' characters start at X + 20 and the last cell ends at X + 280.
+                fs = (Width - BlankLength * 2 - aw) / Math.Max(printString.Length - 1, 1)
             End If
             For i = 1 To printString.Length
                 '----- printFontサイズを超える　-------------------------
@@ -479,7 +482,7 @@ Public Class PrintString
             Else
                 ' Down, the first character starts BlankLength below Y and the last starts fw
                 ' above the bottom margin.
-                fs = (Height - BlankLength * 2 - fw * sl) / (printString.Length - 1)
+                fs = (Height - BlankLength * 2 - fw * sl) / Math.Max(printString.Length - 1, 1)
             End If
 
             '縦向きの場合は、行間を均等にする
@@ -582,7 +585,7 @@ Public Class PrintString
                     hh = bh + fw
                 Else
                     bh = 0
-                    hh = (Width - (fw * printString.Length)) / (printString.Length - 1)
+                    hh = (Width - (fw * printString.Length)) / Math.Max(printString.Length - 1, 1)
                     hh = hh + fw
                 End If
             End If
@@ -607,7 +610,7 @@ Public Class PrintString
                     hh = bh + fh
                 Else
                     bh = 0
-                    hh = (Height - (fh * printString.Length)) / (printString.Length - 1)
+                    hh = (Height - (fh * printString.Length)) / Math.Max(printString.Length - 1, 1)
                     hh = hh + fh
                 End If
             End If

@@ -132,12 +132,11 @@ Public Class Time
                  ByVal motoTimeZone As Single) As String
     ' A target offset of 0 gives GMT.
     Dim theTime As DateTime = TimeZone(tempTime, motoTimeZone, 0)
-    ' Weekday and month names come from the fixed tables below, so they do not change with
-    ' culture. The time part uses ToLongTimeString and follows the current culture. Day is written
-    ' without a leading zero.
+    ' Weekday and month names come from the fixed tables below, and the time part is always
+    ' HH:mm:ss, so none of it changes with culture. Day is written without a leading zero.
     HttpTimeString = GetWeekSign(theTime) & ", " & theTime.Day & " " &
                  GetMonthSign(theTime) & " " & theTime.Year & " " &
-                 theTime.ToLongTimeString & " GMT"
+                 theTime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & " GMT"
 
   End Function
   ''' <summary>
