@@ -122,6 +122,11 @@ Public Class PrintTests
         evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, 50.0F)
         Assert.InRange(Ink().Left, 60, 70)
         Assert.InRange(Ink().Right, 230, 262)
+        ' A string too wide for the space between the margins is squeezed into it.
+        g.Clear(Color.White)
+        evtaVo.PrintString.LayoutWithBlank(e, "WWWWWWWW", 10, 10, 100, 40, font, True, 20.0F)
+        Assert.InRange(Ink().Left, 20, 35)
+        Assert.InRange(Ink().Right, 70, 92)
         Dim isRed As Func(Of Boolean) = Function() Enumerable.Range(0, 400).Any(Function(x) Enumerable.Range(0, 200).Any(Function(y) bmp.GetPixel(x, y).R > 150 AndAlso bmp.GetPixel(x, y).G < 100))
         g.Clear(Color.White)
         evtaVo.PrintString.LayoutWithBlank(e, "AB", 10, 10, 300, 40, font, True, 50.0F, Color.Red)

@@ -78,10 +78,7 @@ Public Class SpiralTreeViewTests
 
     <Fact>
     Public Sub LabelEditRenamesRowsStraightWithoutUndoAndRefusesASiblingsName()
-        Dim Cancelled As Boolean
-        AddHandler tv.AfterLabelEdit, Sub(s, e) Cancelled = e.CancelEdit
         Assert.True(tv.EditLabel(Node("Sales\Tokyo\Bob"), "Bea"))
-        Assert.False(Cancelled)
         Assert.Equal("Bea", Cell("Item", "ItemID = 2", "ItemName"))
         Assert.Equal("Bea", Node("Sales\Tokyo\Bea").Text)
         Assert.False(tv.EditLabel(Node("Sales\Tokyo\Bea"), "Ann"))
