@@ -10,42 +10,14 @@ namespace DmsFormsCtrl
 	/// </summary>
 	public class FormCtrl : System.Windows.Forms.Form
     {
-        private MoveFocusPrevEventHandler MoveFocusPrevEvent;
-        public event MoveFocusPrevEventHandler MoveFocusPrev
-        {
-            // Synchronized locks on this form instance, so adding and removing handlers from other
-            // threads cannot overlap.
-            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            add
-            {
-                this.MoveFocusPrevEvent += value;
-            }
-            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            remove
-            {
-                this.MoveFocusPrevEvent -= value;
-            }
-        }
+        public event MoveFocusPrevEventHandler MoveFocusPrev;
         /// <summary>
         /// Setting Cancel to true keeps focus on ctlForm, which is the control that had focus when
         /// the key was pressed.
         /// </summary>
         public  delegate void MoveFocusPrevEventHandler(Control ctlForm, ref bool Cancel);
 
-        private MoveFocusNextEventHandler MoveFocusNextEvent;
-        public event MoveFocusNextEventHandler MoveFocusNext
-        {
-            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            add
-            {
-                this.MoveFocusNextEvent += value;
-            }
-            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            remove
-            {
-                this.MoveFocusNextEvent -= value;
-            }
-        }
+        public event MoveFocusNextEventHandler MoveFocusNext;
         public delegate void MoveFocusNextEventHandler(Control ctlForm, ref bool Cancel);
 
         private System.ComponentModel.Container components;
@@ -90,7 +62,7 @@ namespace DmsFormsCtrl
         #endregion
 
         private System.Windows.Forms.Keys m_MoveFocusNextKey = System.Windows.Forms.Keys.Tab;
-        [System.ComponentModel.DescriptionAttribute("フォーカスの移動に使うキーの設定。（次移動）"), System.ComponentModel.DefaultValue(9)]
+        [System.ComponentModel.DescriptionAttribute("フォーカスの移動に使うキーの設定。（次移動）"), System.ComponentModel.DefaultValue((int)System.Windows.Forms.Keys.Tab)]
         public System.Windows.Forms.Keys MoveFocusNextKey
         {
             get
@@ -104,7 +76,7 @@ namespace DmsFormsCtrl
         }
 
         private System.Windows.Forms.Keys m_MoveFocusPrevKey = System.Windows.Forms.Keys.Escape;
-        [System.ComponentModel.DescriptionAttribute("フォーカスの移動に使うキーの設定。（前移動）"), System.ComponentModel.DefaultValue(27)]
+        [System.ComponentModel.DescriptionAttribute("フォーカスの移動に使うキーの設定。（前移動）"), System.ComponentModel.DefaultValue((int)System.Windows.Forms.Keys.Escape)]
         public System.Windows.Forms.Keys MoveFocusPrevKey
         {
             get
@@ -131,7 +103,7 @@ namespace DmsFormsCtrl
             {
                 // Every handler gets the same Cancel flag by ref, so a later handler can undo a
                 // cancel set by an earlier one.
-                if (this.MoveFocusNextEvent != null) this.MoveFocusNextEvent(this.ActiveControl, ref Cancel);
+                if (this.MoveFocusNext != null) this.MoveFocusNext(this.ActiveControl, ref Cancel);
                 // The last argument is false, so focus stops at the last tab stop instead of
                 // wrapping to the first one.
                 if (!Cancel) this.SelectNextControl(this.ActiveControl, true, true, true, false);
@@ -139,7 +111,7 @@ namespace DmsFormsCtrl
             //------ 前移動 ------
             else if (keyCode == this.m_MoveFocusPrevKey)
             {
-                if (this.MoveFocusPrevEvent != null) this.MoveFocusPrevEvent(this.ActiveControl, ref Cancel);
+                if (this.MoveFocusPrev != null) this.MoveFocusPrev(this.ActiveControl, ref Cancel);
                 if (!Cancel) this.SelectNextControl(this.ActiveControl, false, true, true, false);
             }
             // The base call comes after the focus move, so KeyDown subscribers get the key once
@@ -166,9 +138,9 @@ namespace DmsFormsCtrl
         /// </summary>
         public void MoveFocus(Control ctlForm, ref bool Cancel)
         {
-            if (this.MoveFocusNextEvent != null)
+            if (this.MoveFocusNext != null)
             {
-                this.MoveFocusNextEvent(ctlForm, ref Cancel);
+                this.MoveFocusNext(ctlForm, ref Cancel);
             }
         }
     }
