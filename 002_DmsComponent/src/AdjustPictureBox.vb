@@ -51,7 +51,7 @@ Public Class AdjustPictureBox
     ''' </summary>
     Public Sub CancelEdit()
         '還原編輯前的圖片
-        Image = CType(OriginalBmp, Image)
+        Image = OriginalBmp
         Me.Refresh()
     End Sub
 
@@ -75,21 +75,21 @@ Public Class AdjustPictureBox
                 ' example, R = 200 with Contrast = 50 gives 73 * 0.5 = 36.5, which CType rounds to
                 ' even (36), so R becomes 236. R = 27 gives -50 and clamps to 0. Contrast = -100
                 ' makes every channel exactly 127.
-                R = CType((col.R - 127) * Contrast / 100, Integer)
-                G = CType((col.G - 127) * Contrast / 100, Integer)
-                B = CType((col.B - 127) * Contrast / 100, Integer)
+                R = CType((col.R - 127) * Contrast / MaxValue, Integer)
+                G = CType((col.G - 127) * Contrast / MaxValue, Integer)
+                B = CType((col.B - 127) * Contrast / MaxValue, Integer)
                 rgbTemp.R = CType(AdjustValue(col.R + R, 0, 255), Byte)
                 rgbTemp.G = CType(AdjustValue(col.G + G, 0, 255), Byte)
                 rgbTemp.B = CType(AdjustValue(col.B + B, 0, 255), Byte)
                 rgbTemp = AdjustRGB(rgbTemp)
                 ' Alpha is forced to 255, so any transparency in the source is dropped.
                 DestinationBmp.SetPixel(x, y, _
-                    Color.FromArgb(255, CType(rgbTemp.R, Integer), CType(rgbTemp.G, Integer), CType(rgbTemp.B, Integer)))
+                    Color.FromArgb(255, rgbTemp.R, rgbTemp.G, rgbTemp.B))
             Next
         Next
 
         ContrastBmp.Dispose()
-        Image = CType(DestinationBmp, Image)
+        Image = DestinationBmp
         Refresh()
     End Sub
 
@@ -116,12 +116,12 @@ Public Class AdjustPictureBox
                 rgbTemp.B = CType(AdjustValue(col.B + Brightness, 0, 255), Byte)
                 rgbTemp = AdjustRGB(rgbTemp)
                 DestinationBmp.SetPixel(x, y, _
-                    Color.FromArgb(255, CType(rgbTemp.R, Integer), CType(rgbTemp.G, Integer), CType(rgbTemp.B, Integer)))
+                    Color.FromArgb(255, rgbTemp.R, rgbTemp.G, rgbTemp.B))
             Next
         Next
 
         BrightnessBmp.Dispose()
-        Image = CType(DestinationBmp, Image)
+        Image = DestinationBmp
         Me.Refresh()
     End Sub
 
@@ -154,26 +154,26 @@ Public Class AdjustPictureBox
                     ' At full scale (CyanRed = 100) C drops by MaxAdjust, 0.1, which raises red by
                     ' about 25.5 once converted back. For example, R = 100 gives C ≈ 0.608, then
                     ' 0.508, then R ≈ 125.
-                    cmyTemp.C = CType(cmyTemp.C - MaxAdjust * CyanRed / 100, Single)
-                    cmyTemp.M = CType(cmyTemp.M - MaxAdjust * MagentaGreen / 100, Single)
-                    cmyTemp.Y = CType(cmyTemp.Y - MaxAdjust * YellowBlue / 100, Single)
+                    cmyTemp.C = CType(cmyTemp.C - MaxAdjust * CyanRed / MaxValue, Single)
+                    cmyTemp.M = CType(cmyTemp.M - MaxAdjust * MagentaGreen / MaxValue, Single)
+                    cmyTemp.Y = CType(cmyTemp.Y - MaxAdjust * YellowBlue / MaxValue, Single)
                     cmyTemp = AdjustCMY(cmyTemp)
                     rgbTemp = CMY2RGB(cmyTemp)
                     ' The same shift is applied a second time in RGB space, so full scale moves a
                     ' channel by about 51 in total: R = 100 ends near 150. Negative arguments move
                     ' the other way, toward cyan, magenta or yellow.
-                    rgbTemp.R = CType(AdjustValue(CType(rgbTemp.R + MaxAdjust * CyanRed / 100 * 255, Single), 0, 255), Byte)
-                    rgbTemp.G = CType(AdjustValue(CType(rgbTemp.G + MaxAdjust * MagentaGreen / 100 * 255, Single), 0, 255), Byte)
-                    rgbTemp.B = CType(AdjustValue(CType(rgbTemp.B + MaxAdjust * YellowBlue / 100 * 255, Single), 0, 255), Byte)
+                    rgbTemp.R = CType(AdjustValue(CType(rgbTemp.R + MaxAdjust * CyanRed / MaxValue * 255, Single), 0, 255), Byte)
+                    rgbTemp.G = CType(AdjustValue(CType(rgbTemp.G + MaxAdjust * MagentaGreen / MaxValue * 255, Single), 0, 255), Byte)
+                    rgbTemp.B = CType(AdjustValue(CType(rgbTemp.B + MaxAdjust * YellowBlue / MaxValue * 255, Single), 0, 255), Byte)
                     rgbTemp = AdjustRGB(rgbTemp)
                 End If
                 DestinationBmp.SetPixel(x, y, _
-                   Color.FromArgb(255, CType(rgbTemp.R, Integer), CType(rgbTemp.G, Integer), CType(rgbTemp.B, Integer)))
+                   Color.FromArgb(255, rgbTemp.R, rgbTemp.G, rgbTemp.B))
             Next
         Next
 
         CMYBmp.Dispose()
-        Me.Image = CType(DestinationBmp, Image)
+        Me.Image = DestinationBmp
         Me.Refresh()
     End Sub
 
@@ -210,12 +210,12 @@ Public Class AdjustPictureBox
                 hsvTemp = AdjustHSV(hsvTemp)
                 rgbTemp = HSV2RGB(hsvTemp)
                 DestinationBmp.SetPixel(x, y, _
-                   Color.FromArgb(255, CType(rgbTemp.R, Integer), CType(rgbTemp.G, Integer), CType(rgbTemp.B, Integer)))
+                   Color.FromArgb(255, rgbTemp.R, rgbTemp.G, rgbTemp.B))
             Next
         Next
 
         HSVBmp.Dispose()
-        Me.Image = CType(DestinationBmp, Image)
+        Me.Image = DestinationBmp
         Me.Refresh()
     End Sub
 
@@ -318,9 +318,9 @@ Public Class AdjustPictureBox
         mR = CType(2.2179 * (YC1C2.C1 - 0.611764705882353), Integer)
         mB = CType(1.8215 * (YC1C2.C2 - 0.5372549019607843), Integer)
 
-        rgbTemp.Rgamma = CType(my + mB, Integer)
+        rgbTemp.Rgamma = my + mB
         rgbTemp.Ggamma = CType(my - 0.194 * mR - 0.509 * mB, Integer)
-        rgbTemp.Bgamma = CType(my + mR, Integer)
+        rgbTemp.Bgamma = my + mR
 
         YC1C22RGBgamma = rgbTemp
     End Function
@@ -363,7 +363,7 @@ Public Class AdjustPictureBox
 
         RGBgamma2YIQ = yiqTemp
     End Function
-    Private Function YUV2RGB(ByVal YIQ As YIQ) As RGB
+    Private Function YIQ2RGB(ByVal YIQ As YIQ) As RGB
         Return RGBgamma2RGB(YIQ2RGBgamma(YIQ))
     End Function
     Private Function YIQ2RGBgamma(ByVal YIQ As YIQ) As RGBgamma
@@ -516,14 +516,13 @@ Public Class AdjustPictureBox
         Dim capacity As Double
         Dim hsvTemp As HSV
         Dim rh, gh, bh As Integer
-        Dim Temperary() As Single = New Single() {CType(RGB.R, Single), CType(RGB.G, Single), CType(RGB.B, Single)}
+        Dim Temperary() As Single = New Single() {RGB.R, RGB.G, RGB.B}
 
         Array.Sort(Temperary)
         max = CType(Temperary(Temperary.Length - 1), Integer)
         min = CType(Temperary(0), Integer)
         capacity = max - min
         hsvTemp.V = max
-        capacity = max - min
         If capacity = 0 Then
             hsvTemp.S = 0
         Else
@@ -610,9 +609,9 @@ Public Class AdjustPictureBox
         red = CType(RGB.R / 255, Single)
         green = CType(RGB.G / 255, Single)
         blue = CType(RGB.B / 255, Single)
-        cmyTemp.C = CType(1 - red, Single)
-        cmyTemp.M = CType(1 - green, Single)
-        cmyTemp.Y = CType(1 - blue, Single)
+        cmyTemp.C = 1 - red
+        cmyTemp.M = 1 - green
+        cmyTemp.Y = 1 - blue
 
         RGB2CMY = cmyTemp
     End Function
@@ -620,9 +619,9 @@ Public Class AdjustPictureBox
         Dim red, green, blue As Single
         Dim rgbTemp As RGB
 
-        red = CType(1 - CMY.C, Single)
-        green = CType(1 - CMY.M, Single)
-        blue = CType(1 - CMY.Y, Single)
+        red = 1 - CMY.C
+        green = 1 - CMY.M
+        blue = 1 - CMY.Y
         rgbTemp.R = CType(red * 255, Byte)
         rgbTemp.G = CType(green * 255, Byte)
         rgbTemp.B = CType(blue * 255, Byte)
@@ -652,7 +651,7 @@ Public Class AdjustPictureBox
 
         RGB2CMYK = cmykTemp
     End Function
-    Private Function CMY2RGB(ByVal CMYK As CMYK) As RGB
+    Private Function CMYK2RGB(ByVal CMYK As CMYK) As RGB
         Dim red, green, blue As Single
         Dim rgbTemp As RGB
         Dim k_TempArray_c() As Single = New Single() {1, CMYK.C * (1 - CMYK.K) + CMYK.K}
@@ -670,7 +669,7 @@ Public Class AdjustPictureBox
         rgbTemp.R = CType(red * 255, Byte)
         rgbTemp.G = CType(green * 255, Byte)
         rgbTemp.B = CType(blue * 255, Byte)
-        CMY2RGB = rgbTemp
+        CMYK2RGB = rgbTemp
     End Function
 
     ''' <summary>
