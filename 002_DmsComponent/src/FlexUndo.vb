@@ -78,10 +78,6 @@ Public Class FlexUndo
     '一連の動作の開始
     Public Sub BeginEdit(ByVal OperationTitle As String)
         ' An operation still open is closed, and a new one starts.
-        If OperationFlg Then
-            OperationFlg = False
-        End If
-
         OperationFlg = True
         OperationNo += 1
         TargetOpeNo = OperationNo
@@ -154,7 +150,7 @@ Public Class FlexUndo
             Exit Sub
         End If
 
-        If AfterRow Is Nothing And AfterRow Is Nothing Then
+        If AfterRow Is Nothing Then
             DeleteRow(TableIDName, BeforeRow)
             Exit Sub
         End If
@@ -224,7 +220,7 @@ Public Class FlexUndo
     End Sub
 #End Region
 
-#Region "OperationItemItemへ列単位の情報の記録"
+#Region "OperationItemへ列単位の情報の記録"
     '列単位の情報の記録
     Public Sub RecordItem(ByVal RecordID As Integer, ByVal BeforeRow As DataRow, ByVal AfterRow As DataRow)
         Dim ColumnName As String
@@ -349,12 +345,12 @@ Public Class FlexUndo
             Return NotFound
         End If
 
-        Status = 0
+        Status = Excellence
 
         For Each rOperationRecordRow In rOperationRecordRows
 
             IntegrityStatus = UndoStart(rOperationRecordRow)
-            If Status = 0 And Not IntegrityStatus = 0 Then
+            If Status = Excellence And Not IntegrityStatus = Excellence Then
                 Status = IntegrityStatus
             End If
 
@@ -486,12 +482,12 @@ Public Class FlexUndo
             Return NotFound
         End If
 
-        Status = 0
+        Status = Excellence
 
         For Each rRow In rRows
 
             IntegrityStatus = RedoStart(rRow)
-            If Status = 0 And Not IntegrityStatus = 0 Then
+            If Status = Excellence And Not IntegrityStatus = Excellence Then
                 Status = IntegrityStatus
             End If
 
@@ -625,7 +621,7 @@ Public Class FlexUndo
     End Sub
 #End Region
 
-#Region "Failer Recovery"
+#Region "Failure Recovery"
     Public Sub RecoveryLostData()
         Dim rOperationRows() As DataRow = dstFlexUndo.Tables("Operation").Select("FlleSave = False", "OperationID")
 
@@ -722,8 +718,8 @@ Public Class FlexUndo
     End Sub
 #End Region
 
-    Private Shared Excellence As Object = 0
-    Private Shared NotFound As Object = 1
-    Private Shared Overlap As Object = -1
+    Private Const Excellence As Integer = 0
+    Private Const NotFound As Integer = 1
+    Private Const Overlap As Integer = -1
 
 End Class
