@@ -192,6 +192,8 @@ Public Class ComponentTests
         Dim key() As Byte = Enumerable.Range(1, 16).Select(Function(i) CByte(i)).ToArray()
         Dim writer As New clsDataSet With {.Dst = source, .BytKey = key, .BytIV = New Byte(15) {}}
         Assert.True(writer.WriteXmlSecurity(filePath))
+        ' The message runs on a thread of its own; no other test may draw while it does.
+        CType(GetType(clsDataSet).GetField("MsgThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(writer), Threading.Thread).Join()
         Assert.DoesNotContain("secret", File.ReadAllText(filePath))
 
         Dim reader As New clsDataSet With {.Dst = New DataSet, .BytKey = key, .BytIV = New Byte(15) {}, .ShowMessage = False}
