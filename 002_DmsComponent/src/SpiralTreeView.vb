@@ -532,7 +532,6 @@ Public Class SpiralTreeView
             '選択されているのがItemか
             If spiralID = -1 Then
 
-                strSelect = SpiralIDColumn & " = '" & spiralID & "'"
                 Dim ItemRow() As DataRow
                 ItemRow = ItemTable.Select(ItemNameColumn & " = '" & _
                                        Replace(NodeFullPath(NodeFullPath.Length - 1), "'", "''") & "' AND " & _
@@ -691,19 +690,18 @@ Public Class SpiralTreeView
     End Sub
 
     ''' <summary>
-    ''' Despite the parameter names, parentNode is the dragged node and childNode is the drop
-    ''' target. Returns True when the drop must be refused: the target is an item (ID below 0), it
-    ''' already has a same-named child, or it lies anywhere under the dragged node.
+    ''' Returns True when the drop must be refused: the target is an item (ID below 0), it already
+    ''' has a same-named child, or it lies anywhere under the dragged node.
     ''' </summary>
-    Private Function IsChildNode(ByVal parentNode As TreeNode, ByVal childNode As TreeNode) As Boolean
-        If GetTargetID(childNode) < 0 Then
+    Private Function IsChildNode(ByVal draggedNode As TreeNode, ByVal targetNode As TreeNode) As Boolean
+        If GetTargetID(targetNode) < 0 Then
             Return True
         End If
-        If IsOverlapNode(parentNode, childNode) = True Then
+        If IsOverlapNode(draggedNode, targetNode) = True Then
             Return True
         End If
 
-        If childNode.FullPath.StartsWith(parentNode.FullPath & PathSeparator) Then
+        If targetNode.FullPath.StartsWith(draggedNode.FullPath & PathSeparator) Then
             Return True
         End If
         Return False
@@ -714,26 +712,26 @@ Public Class SpiralTreeView
     ''' (negative ID) is checked against the items under the target, and a dragged group against the
     ''' groups under the target. With no item table, every drop of an item is refused.
     ''' </summary>
-    Private Function IsOverlapNode(ByVal parentNode As TreeNode, ByVal childNode As TreeNode) As Boolean
+    Private Function IsOverlapNode(ByVal draggedNode As TreeNode, ByVal targetNode As TreeNode) As Boolean
         Dim itemRow() As DataRow
-        Dim parentID As Integer
-        Dim childID As Integer
+        Dim draggedID As Integer
+        Dim targetID As Integer
 
-        parentID = GetTargetID(parentNode)
-        childID = GetTargetID(childNode)
+        draggedID = GetTargetID(draggedNode)
+        targetID = GetTargetID(targetNode)
 
-        If parentID < 0 Then
+        If draggedID < 0 Then
             If ItemTable Is Nothing Then
                 Return True
             End If
-            itemRow = ItemTable.Select(ItemPositionColumn & " = '" & childID & "' AND " & ItemNameColumn & " = '" & Replace(parentNode.Text, "'", "''") & "'")
+            itemRow = ItemTable.Select(ItemPositionColumn & " = '" & targetID & "' AND " & ItemNameColumn & " = '" & Replace(draggedNode.Text, "'", "''") & "'")
             If itemRow.Length = 0 Then
                 Return False
             Else
                 Return True
             End If
         Else
-            itemRow = SpiralTable.Select(SpiralPositionColumn & " = '" & childID & "' AND " & SpiralNameColumn & " = '" & Replace(parentNode.Text, "'", "''") & "'")
+            itemRow = SpiralTable.Select(SpiralPositionColumn & " = '" & targetID & "' AND " & SpiralNameColumn & " = '" & Replace(draggedNode.Text, "'", "''") & "'")
             If itemRow.Length = 0 Then
                 Return False
             Else
@@ -1348,9 +1346,9 @@ Public Class SpiralTreeView
     ''' </summary>
     Sub AddNormal(ByVal TargetNode As TreeNodeCollection, ByVal NodeName() As String, ByVal imageIndex As Integer, ByVal selectedImageIndex As Integer)
         Dim i As Integer
-        Dim dt As TreeNode = GetChildNode(TargetNode, NodeName(0))
+        Dim childNode As TreeNode = GetChildNode(TargetNode, NodeName(0))
 
-        If dt Is Nothing Then
+        If childNode Is Nothing Then
             Dim node As TreeNode
             If imageIndex < 0 Then
                 node = New TreeNode(NodeName(0))
@@ -1359,11 +1357,11 @@ Public Class SpiralTreeView
             End If
 
             TargetNode.Add(node)
-            dt = GetChildNode(TargetNode, NodeName(0))
+            childNode = GetChildNode(TargetNode, NodeName(0))
         End If
 
         If NodeName.Length - 1 = 0 Then
-            TNode = dt
+            TNode = childNode
             Exit Sub
         End If
 
@@ -1372,7 +1370,7 @@ Public Class SpiralTreeView
             SearchNodeName(i) = NodeName(i + 1)
         Next
 
-        AddNormal(dt.Nodes, SearchNodeName, imageIndex, selectedImageIndex)
+        AddNormal(childNode.Nodes, SearchNodeName, imageIndex, selectedImageIndex)
 
     End Sub
 
@@ -1391,9 +1389,9 @@ Public Class SpiralTreeView
     ''' </summary>
     Sub AddRevers(ByVal TargetNode As TreeNodeCollection, ByVal NodeName() As String, ByVal imageIndex As Integer, ByVal selectedImageIndex As Integer)
         Dim i As Integer
-        Dim dt As TreeNode = GetChildNode(TargetNode, NodeName(NodeName.Length - 1))
+        Dim childNode As TreeNode = GetChildNode(TargetNode, NodeName(NodeName.Length - 1))
 
-        If dt Is Nothing Then
+        If childNode Is Nothing Then
             Dim node As TreeNode
             If imageIndex < 0 Then
                 node = New TreeNode(NodeName(NodeName.Length - 1))
@@ -1401,11 +1399,11 @@ Public Class SpiralTreeView
                 node = New TreeNode(NodeName(NodeName.Length - 1), imageIndex, selectedImageIndex)
             End If
             TargetNode.Add(node)
-            dt = GetChildNode(TargetNode, NodeName(NodeName.Length - 1))
+            childNode = GetChildNode(TargetNode, NodeName(NodeName.Length - 1))
         End If
 
         If NodeName.Length - 1 = 0 Then
-            TNode = dt
+            TNode = childNode
             Exit Sub
         End If
 
@@ -1413,7 +1411,7 @@ Public Class SpiralTreeView
         For i = 0 To NodeName.Length - 2
             SearchNodeName(i) = NodeName(i)
         Next
-        AddRevers(dt.Nodes, SearchNodeName, imageIndex, selectedImageIndex)
+        AddRevers(childNode.Nodes, SearchNodeName, imageIndex, selectedImageIndex)
     End Sub
 #End Region
 
@@ -1440,13 +1438,11 @@ Public Class SpiralTreeView
             Undo.AddRow(SpiralIDColumn, row)
             Undo.EndEdit()
         Else
-            Dim parentID As Integer = parentPosition
-
             row = Me.SpiralTable.NewRow
 
             row.Item(SpiralIDColumn) = Val(Me.SpiralTable.Compute("Max(" & SpiralIDColumn & ")", Nothing).ToString) + 1
             row.Item(SpiralNameColumn) = newName
-            row.Item(SpiralPositionColumn) = parentID
+            row.Item(SpiralPositionColumn) = parentPosition
 
             Undo.BeginEdit(AddNodeUndo)
             Undo.AddRow(SpiralIDColumn, row)
@@ -1532,10 +1528,10 @@ Public Class SpiralTreeView
 
         strSelect = SpiralPositionColumn + " = '" + CStr(MasterID) + "'"
         UnderSpiralRow = SpiralTable.Select(strSelect)
-        For Each quick As DataRow In UnderSpiralRow
-            Me.DelUnderItem(CType(quick.Item(SpiralIDColumn), Integer))
+        For Each childRow As DataRow In UnderSpiralRow
+            Me.DelUnderItem(CType(childRow.Item(SpiralIDColumn), Integer))
 
-            Undo.DeleteRow(SpiralIDColumn, quick)
+            Undo.DeleteRow(SpiralIDColumn, childRow)
         Next
     End Sub
 #End Region
@@ -1761,15 +1757,15 @@ Public Class SpiralTreeView
 
     ''' <summary>
     ''' Stops at the first Nothing element and returns the node reached so far. TNode is Nothing
-    ''' when the last name is not found. A missing intermediate name leaves dt as Nothing, and the
-    ''' next call then fails.
+    ''' when the last name is not found. A missing intermediate name leaves childNode as Nothing,
+    ''' and the next call then fails.
     ''' </summary>
     Private Sub SelectNormal(ByVal TargetNode As TreeNodeCollection, ByVal NodeName() As String)
         Dim i As Integer
-        Dim dt As TreeNode = GetChildNode(TargetNode, NodeName(0))
+        Dim childNode As TreeNode = GetChildNode(TargetNode, NodeName(0))
 
         If NodeName.Length - 1 = 0 Then
-            TNode = dt
+            TNode = childNode
             Exit Sub
         End If
 
@@ -1778,11 +1774,11 @@ Public Class SpiralTreeView
             SearchNodeName(i) = NodeName(i + 1)
         Next
         If SearchNodeName(0) Is Nothing Then
-            TNode = dt
+            TNode = childNode
             Exit Sub
         End If
 
-        SelectNormal(dt.Nodes, SearchNodeName)
+        SelectNormal(childNode.Nodes, SearchNodeName)
     End Sub
 
     ''' <summary>ノードの取得 逆順</summary>
@@ -1801,10 +1797,10 @@ Public Class SpiralTreeView
     ''' </summary>
     Private Sub SelectRevers(ByVal TargetNode As TreeNodeCollection, ByVal NodeName() As String)
         Dim i As Integer
-        Dim dt As TreeNode = GetChildNode(TargetNode, NodeName(NodeName.Length - 1))
+        Dim childNode As TreeNode = GetChildNode(TargetNode, NodeName(NodeName.Length - 1))
 
         If NodeName.Length - 1 = 0 Then
-            TNode = dt
+            TNode = childNode
             Exit Sub
         End If
 
@@ -1813,11 +1809,11 @@ Public Class SpiralTreeView
             SearchNodeName(i) = NodeName(i)
         Next
         If SearchNodeName(SearchNodeName.Length - 1) Is Nothing Then
-            TNode = dt
+            TNode = childNode
             Exit Sub
         End If
 
-        SelectRevers(dt.Nodes, SearchNodeName)
+        SelectRevers(childNode.Nodes, SearchNodeName)
     End Sub
 #End Region
 
@@ -1862,7 +1858,6 @@ Public Class SpiralTreeView
         If NodeName.Length = 0 Then
 
         Else
-            Dim parentID As Integer = GetSpiralParentID()
             ' An item is identified by its owning group ID together with its name.
             Dim strSelect As String = ItemPositionColumn + " = " + CStr(GetSpiralParentID()) + " AND " + _
                                           ItemNameColumn + " = '" + Replace(NodeName(NodeName.Length - 1), "'", "''") + "'"
