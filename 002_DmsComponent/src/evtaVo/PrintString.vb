@@ -54,7 +54,6 @@ Public Class PrintString
 
         Else
 
-            signWidth = g.MeasureString((-1 * printNumber), printFont).Width / 10
             Call StandardBase(e, printNumber, X, Y, Width, Height, printFont, True, Color.Black, StringAlignment.Far, VerticalAlignment, False)
 
         End If
@@ -244,7 +243,6 @@ Public Class PrintString
             Exit Sub
         End If
 
-        Dim g As Graphics = e.Graphics
         Dim fh As Single
         Dim i As Integer
 
@@ -544,7 +542,7 @@ Public Class PrintString
                         ByVal Width As Single, _
                         ByVal Height As Single, _
                         ByVal printFont As System.Drawing.Font, _
-                        ByVal LandScape As Integer, _
+                        ByVal LandScape As Boolean, _
                         ByVal BlankFlg As Boolean, _
                         ByVal Color As System.Drawing.Color, _
                         ByVal Alignment As StringAlignment, _
@@ -554,23 +552,18 @@ Public Class PrintString
             Exit Sub
         End If
 
-        Dim g As Graphics = e.Graphics
         Dim i As Integer
         Dim fw, fh, bh As Single
         Dim sl As Single = 1
         Dim hh As Single
 
-        ' LandScape arrives here as an Integer, while the public overloads pass a Boolean. With
-        ' Option Strict Off, True converts to -1 and False to 0, so -1 is the across case. Keep
-        ' the parameter type and this test in step.
-        If LandScape = -1 Then
+        If LandScape = True Then
             fh = Measure.StringWidth(e, printString, printFont)
             If Width < fh Then
                 ' When the string is too wide, sl shrinks the characters to Width / measured width
                 ' and the step becomes Width / length, with no outer gaps.
                 sl = Width / fh
 
-                hh = Width / printString.Length
                 bh = 0
                 hh = Width / printString.Length
                 '縮小すると若干左に寄るため

@@ -155,22 +155,21 @@ Public Class Time
   End Function
   '曜日を求める関数
   Public Shared Function GetWeekSign(ByVal tempTime As Date) As String
-    ' DayOfWeek only takes 0 to 6, so every value has a case. The names are fixed English
-    ' abbreviations.
+    ' Every DayOfWeek value has a case. The names are fixed English abbreviations.
     Select Case tempTime.DayOfWeek
-      Case 0
+      Case DayOfWeek.Sunday
         GetWeekSign = "Sun"
-      Case 1
+      Case DayOfWeek.Monday
         GetWeekSign = "Mon"
-      Case 2
+      Case DayOfWeek.Tuesday
         GetWeekSign = "Tue"
-      Case 3
+      Case DayOfWeek.Wednesday
         GetWeekSign = "Wed"
-      Case 4
+      Case DayOfWeek.Thursday
         GetWeekSign = "Thu"
-      Case 5
+      Case DayOfWeek.Friday
         GetWeekSign = "Fri"
-      Case 6
+      Case DayOfWeek.Saturday
         GetWeekSign = "Sat"
     End Select
   End Function
@@ -180,19 +179,19 @@ Public Class Time
   Public Shared Function GetWeekString(ByVal tempTime As Date) As String
     ' Same mapping as GetWeekSign, with full English names.
     Select Case tempTime.DayOfWeek
-      Case 0
+      Case DayOfWeek.Sunday
         GetWeekString = "Sunday"
-      Case 1
+      Case DayOfWeek.Monday
         GetWeekString = "Monday"
-      Case 2
+      Case DayOfWeek.Tuesday
         GetWeekString = "Tuesday"
-      Case 3
+      Case DayOfWeek.Wednesday
         GetWeekString = "Wednesday"
-      Case 4
+      Case DayOfWeek.Thursday
         GetWeekString = "Thursday"
-      Case 5
+      Case DayOfWeek.Friday
         GetWeekString = "Friday"
-      Case 6
+      Case DayOfWeek.Saturday
         GetWeekString = "Saturday"
     End Select
   End Function
