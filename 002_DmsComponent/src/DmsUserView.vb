@@ -48,7 +48,7 @@ Public Class DmsUserView
         Select Case e.KeyCode
             Case Me.m_MoveFocusNextKey
                 ' 次移動イベント発生
-                RaiseEvent MoveFocusNext(CType(Me.ActiveControl, Control), Cancel)
+                RaiseEvent MoveFocusNext(Me.ActiveControl, Cancel)
 
                 ' キャンセルされていなかったら
                 ' 標準処理でフォーカスを移動
@@ -57,7 +57,7 @@ Public Class DmsUserView
                 End If
             Case Me.m_MoveFocusPrevKey
                 ' 前移動イベント発生
-                RaiseEvent MoveFocusPrev(CType(Me.ActiveControl, Control), Cancel)
+                RaiseEvent MoveFocusPrev(Me.ActiveControl, Cancel)
 
                 ' キャンセルされていなかったら
                 ' 標準処理でフォーカスを移動

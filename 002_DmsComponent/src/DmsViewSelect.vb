@@ -55,19 +55,15 @@ Public Class DmsViewSelect
     End Function
 
     Public Sub BackGroundAdd(ByVal addObject As Object)
-        Dim FfrmObject As Object
         Try
-            FfrmObject = New Control
-            FfrmObject = addObject
-
-            With FfrmObject
+            With addObject
                 .Location = New System.Drawing.Point(0, 0)
                 .Visible = True
                 .Dock = System.Windows.Forms.DockStyle.Fill
                 .Name = "BackGround"
             End With
 
-            Me.Controls.Add(FfrmObject)
+            Me.Controls.Add(addObject)
         Catch ex As Exception
             Console.WriteLine(ex.Message)
             Console.WriteLine(ex.StackTrace)
@@ -75,11 +71,8 @@ Public Class DmsViewSelect
     End Sub
 
     Public Sub ViewAdd(ByVal addObject As Object, ByVal objectName As String)
-        Dim FfrmObject As Object
         Try
-            FfrmObject = New Control
-            FfrmObject = addObject
-            With FfrmObject
+            With addObject
                 .Location = New System.Drawing.Point(0, 0)
                 .Dock = System.Windows.Forms.DockStyle.Fill
                 .Name = objectName
@@ -87,7 +80,7 @@ Public Class DmsViewSelect
                 .Visible = False
             End With
 
-            Me.Controls.Add(FfrmObject)
+            Me.Controls.Add(addObject)
         Catch ex As Exception
             Console.WriteLine(ex.Message)
             Console.WriteLine(ex.StackTrace)

@@ -53,7 +53,6 @@ Public Class clsComboBox
         ' An empty string also ends here, and so does text already in the list.
         If Node = Nothing Then Exit Sub
 
-        Dim Chk As Boolean = True
         If cmbBox.Items.Count > 0 Then
             For i As Integer = 0 To cmbBox.Items.Count - 1
                 If Node = cmbBox.Items(i).Text Then
@@ -61,9 +60,7 @@ Public Class clsComboBox
                 End If
             Next
         End If
-        If Chk = True Then
-            cmbBox.Items.Add(Node)
-        End If
+        cmbBox.Items.Add(Node)
 
     End Sub
 

@@ -21,9 +21,9 @@ Public Class clsDataGrid
         'TableStyle設定
         tblStyle = New DataGridTableStyle
         tblStyle.MappingName = Str
-        tblStyle.AlternatingBackColor = Color.FromArgb(CType(240, Byte), CType(240, Byte), CType(240, Byte))
-        tblStyle.HeaderForeColor = Color.FromArgb(CType(255, Byte), CType(255, Byte), CType(255, Byte))
-        tblStyle.HeaderBackColor = Color.FromArgb(CType(0, Byte), CType(0, Byte), CType(0, Byte))
+        tblStyle.AlternatingBackColor = Color.FromArgb(240, 240, 240)
+        tblStyle.HeaderForeColor = Color.FromArgb(255, 255, 255)
+        tblStyle.HeaderBackColor = Color.FromArgb(0, 0, 0)
         tblStyle.HeaderFont = New Font("Tahoma", 9, FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DtGrid.TableStyles.Add(tblStyle)
     End Sub
@@ -32,7 +32,7 @@ Public Class clsDataGrid
     ''' </summary>
     Public Sub ClmStringAdd(ByVal Str As String, ByVal Width As Integer, ByVal Alignment As HorizontalAlignment)
         'Column
-        DtTable.Columns.Add(Str, System.Type.GetType("System.String"))
+        DtTable.Columns.Add(Str, GetType(String))
         Dim clmStyle As New DataGridTextBoxColumn
         clmStyle.MappingName = Str
         clmStyle.HeaderText = Str
@@ -46,7 +46,7 @@ Public Class clsDataGrid
     ''' Editable Int32 column. FormatString is a .NET format string, so "#,##0" shows 1234 as 1,234.
     ''' </summary>
     Public Sub ClmNumericAdd(ByVal Str As String, ByVal FormatString As String, ByVal Width As Integer)
-        DtTable.Columns.Add(Str, System.Type.GetType("System.Int32"))
+        DtTable.Columns.Add(Str, GetType(Integer))
         Dim clmStyle As New DataGridTextBoxColumn
         clmStyle.MappingName = Str
         clmStyle.HeaderText = Str
@@ -63,7 +63,7 @@ Public Class clsDataGrid
     Public Sub ClmCalculateAdd(ByVal Str As String, ByVal Calculate As String, ByVal FormatString As String, ByVal Width As Integer)
         '計算項目のカラムは#の項数で指定
 
-        DtTable.Columns.Add(Str, System.Type.GetType("System.Int32"), Calculate)
+        DtTable.Columns.Add(Str, GetType(Integer), Calculate)
         Dim clmStyle As New DataGridTextBoxColumn
         clmStyle.MappingName = Str
         clmStyle.HeaderText = Str

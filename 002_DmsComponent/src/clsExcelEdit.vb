@@ -9,12 +9,9 @@ Public Class clsExcelEdit
     ''' </summary>
     Public Function Execute() As Excel.Application
 
-        Dim objDummy As Object
         Dim objExcelApp As Excel.Application
 
         Try
-            objDummy = System.Reflection.Missing.Value
-
             'エクセルアプリケーションオブジェクトの生成
             objExcelApp = New Excel.ApplicationClass
             Return objExcelApp

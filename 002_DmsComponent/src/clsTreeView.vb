@@ -47,9 +47,9 @@ Public Class clsTreeView
     End Sub
 
     Public Function GetTreeNode(ByVal TargetNode As TreeNodeCollection, ByVal NodeName As String) As TreeNode
-        For Each TNode As TreeNode In TargetNode
-            If TNode.Text = NodeName Then
-                GetTreeNode = TNode
+        For Each childNode As TreeNode In TargetNode
+            If childNode.Text = NodeName Then
+                GetTreeNode = childNode
                 Exit Function
             End If
         Next
