@@ -14,13 +14,11 @@ Module basCSV
         Dim iSPTR As Integer                            ' 分析開始位置ポインタ
         Dim i As Integer                                ' ループ用変数
         Dim JK As Integer                               ' ループ用変数
-        Dim cSPLITSTR() As String = Nothing             ' 戻り値用配列変数
         Dim SPLITSTR() As String = Nothing
 
         ' Null input is not parsed; it goes straight to Split.
         If xSTRING = Nothing Then
-            cSPLITSTR = Split(xSTRING, KUGIRI, -1, CompareMethod.Binary)
-            Return cSPLITSTR
+            Return Split(xSTRING, KUGIRI, -1, CompareMethod.Binary)
         End If
 
         iLEN = 0
@@ -93,8 +91,6 @@ Module basCSV
             End If
         Loop
 
-        cSPLITSTR = SPLITSTR
-
-        Return cSPLITSTR
+        Return SPLITSTR
     End Function
 End Module

@@ -11,7 +11,6 @@ Module basErrRecord
         ' log reaches the caller.
         Dim strPath As String
 
-        strPath = Application.StartupPath
         strPath = Path.Combine(Application.StartupPath, LogFileName)
 
         ' Encoding.Default is the system ANSI code page; ErrFileRead uses the same encoding, and
@@ -35,7 +34,6 @@ Module basErrRecord
     Public Sub DeveloperFileWrite(ByVal wStr As String)
         Dim strPath As String
 
-        strPath = Application.StartupPath
         strPath = Path.Combine(Application.StartupPath, LogFileName)
 
         Dim sw As StreamWriter = New StreamWriter(strPath, True, System.Text.Encoding.Default)
@@ -53,7 +51,6 @@ Module basErrRecord
         Dim strPath As String
         Dim sw As StreamWriter
         Try
-            strPath = Application.StartupPath
             strPath = Path.Combine(Application.StartupPath, LogFileName)
             ' False truncates the existing log, leaving only a single blank line.
             sw = New StreamWriter(strPath, False, System.Text.Encoding.Default)
@@ -76,7 +73,6 @@ Module basErrRecord
         Try
             Dim strPath As String
 
-            strPath = Application.StartupPath
             strPath = Path.Combine(Application.StartupPath, LogFileName)
 
             ' File.Copy without the overwrite flag throws when the destination exists or the log
@@ -95,7 +91,6 @@ Module basErrRecord
             Dim strPath As String
             Dim strRead As String
 
-            strPath = Application.StartupPath
             strPath = Path.Combine(Application.StartupPath, LogFileName)
             strRead = Nothing
 

@@ -4,11 +4,7 @@
 ''' at a time.
 ''' </summary>
 Public Class clsLanguageInfo
-    ''' <summary>
-    ''' Stored as a plain DataSet but exposed as dstShakeCall, so the getter relies on an implicit
-    ''' narrowing conversion back to dstShakeCall.
-    ''' </summary>
-    Private Shared _Dst As DataSet
+    Private Shared _Dst As dstShakeCall
     Private Shared _Language As String
 
     ''' <summary>
